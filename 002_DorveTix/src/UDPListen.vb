@@ -1,0 +1,129 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+''' <summary>
+''' Binds the first free port of PortNum, PortNum + 1 and PortNum + 2, and raises GotData once per
+''' datagram.
+''' </summary>
+Public Class UDPListen
+
+    Private MyPort As Integer = 52101
+    Private RemoteIpEndPoint1 As New IPEndPoint(IPAddress.Any, MyPort)
+    Private RemoteIpEndPoint2 As New IPEndPoint(IPAddress.Any, MyPort + 1)
+    Private RemoteIpEndPoint3 As New IPEndPoint(IPAddress.Any, MyPort + 2)
+    Private Client As UdpClient
+    Private ListThread As Thread
+    Private Shuttingdown As Boolean = False
+    Private MyOpenPort As Integer = 0
+    Private Message As String = ""
+    Private MyBytes(-1) As Byte
+    Public Property PortNum() As Integer
+        Get
+            Return MyPort
+        End Get
+        Set(value As Integer)
+            ' New endpoints take effect only on the next Start; a client already bound keeps its
+            ' port.
+            MyPort = value
+            RemoteIpEndPoint1 = New IPEndPoint(IPAddress.Any, MyPort)
+            RemoteIpEndPoint2 = New IPEndPoint(IPAddress.Any, MyPort + 1)
+            RemoteIpEndPoint3 = New IPEndPoint(IPAddress.Any, MyPort + 2)
+        End Set
+    End Property
+    ' message received
+    Public Event GotData()
+    ' message bytes
+    Public ReadOnly Property DataBytes As Byte()
+        Get
+            Return MyBytes
+        End Get
+    End Property
+    ''' <summary>
+    ''' Handles one datagram, then NewInitialize starts a new thread for the next, so only one
+    ''' thread waits in Receive at a time. GotData runs on that thread; read DataBytes in the
+    ''' handler, as the next datagram replaces it.
+    ''' </summary>
+    Private Sub Listening()
+        If Shuttingdown Then Exit Sub
+        ' ShutDown closes the client, which makes the blocked Receive throw; the empty Catch then
+        ' ends the chain of threads.
+        Try
+            Select Case MyOpenPort
+                Case 1
+                    If Shuttingdown = False Then
+                        ' Receive writes the sender's address into the endpoint field.
+                        MyBytes = Client.Receive(RemoteIpEndPoint1)
+                        RaiseEvent GotData()
+                        NewInitialize()
+                    End If
+                Case 2
+                    If Shuttingdown = False Then
+                        MyBytes = Client.Receive(RemoteIpEndPoint2)
+                        RaiseEvent GotData()
+                        NewInitialize()
+                    End If
+                Case 3
+                    If Shuttingdown = False Then
+                        MyBytes = Client.Receive(RemoteIpEndPoint3)
+                        RaiseEvent GotData()
+                        NewInitialize()
+                    End If
+
+                Case Else
+                    Exit Sub
+            End Select
+
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
+    Private Sub NewInitialize()
+        Try
+
+            ListThread = New Thread(AddressOf Listening)
+            ListThread.Start()
+            Shuttingdown = False
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Public Sub ShutDown()
+        MyOpenPort = 0
+        Shuttingdown = True
+        Try
+            ListThread = Nothing
+            Client.Close()
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Public Function Start() As Boolean
+        Try
+            Client = New UdpClient(RemoteIpEndPoint1)
+            MyOpenPort = 1
+            NewInitialize()
+            Return True
+        Catch
+            Try
+                Client = New UdpClient(RemoteIpEndPoint2)
+                MyOpenPort = 2
+                NewInitialize()
+                Return True
+            Catch
+                Try
+                    Client = New UdpClient(RemoteIpEndPoint3)
+                    MyOpenPort = 3
+                    NewInitialize()
+                    Return True
+                Catch ex As Exception
+                    MsgBox("All 3 Server Ports in Use!")
+                    Return False
+                End Try
+            End Try
+        End Try
+    End Function
+End Class
