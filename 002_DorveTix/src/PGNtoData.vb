@@ -6,7 +6,6 @@ Imports DorveTix.NMEA2000_Datatypes
 Imports DorveTix.PGNcommon
 
 
-Imports DorveTix.PGNcommon.Data2000
 
 Public Module PGNtoData
 
@@ -32,14 +31,14 @@ Public Module PGNtoData
         If i > 15 Then Exit Sub
 
 
-        MyBatDetail(i).DCInst = i
-        MyBatDetail(i).SID = PGN.Data(0)
-        MyBatDetail(i).DCType = PGN.Data(2)
-        MyBatDetail(i).Charge = PGN.Data(3)
-        MyBatDetail(i).Health = PGN.Data(4)
-        MyBatDetail(i).TimeRemaining = System.BitConverter.ToInt16(PGN.Data, 5)
-        MyBatDetail(i).ACripple = System.BitConverter.ToInt16(PGN.Data, 7)
-        MyBatDetail(i).Timestamp = DateTime.UtcNow
+        Data2000.MyBatDetail(i).DCInst = i
+        Data2000.MyBatDetail(i).SID = PGN.Data(0)
+        Data2000.MyBatDetail(i).DCType = PGN.Data(2)
+        Data2000.MyBatDetail(i).Charge = PGN.Data(3)
+        Data2000.MyBatDetail(i).Health = PGN.Data(4)
+        Data2000.MyBatDetail(i).TimeRemaining = System.BitConverter.ToInt16(PGN.Data, 5)
+        Data2000.MyBatDetail(i).ACripple = System.BitConverter.ToInt16(PGN.Data, 7)
+        Data2000.MyBatDetail(i).Timestamp = DateTime.UtcNow
 
     End Sub
 
@@ -52,12 +51,12 @@ Public Module PGNtoData
         If BInstance > 15 Then Exit Sub
 
 
-        MyBatteries(BInstance).Instance = BInstance
-        MyBatteries(BInstance).Voltage = System.BitConverter.ToInt16(PGN.Data, 1) * 0.01
-        MyBatteries(BInstance).Current = System.BitConverter.ToInt16(PGN.Data, 3) * 0.1
-        MyBatteries(BInstance).TempK = System.BitConverter.ToUInt16(PGN.Data, 5) * 0.01
-        MyBatteries(BInstance).SID = PGN.Data(7)
-        MyBatteries(BInstance).Timestamp = DateTime.UtcNow
+        Data2000.MyBatteries(BInstance).Instance = BInstance
+        Data2000.MyBatteries(BInstance).Voltage = System.BitConverter.ToInt16(PGN.Data, 1) * 0.01
+        Data2000.MyBatteries(BInstance).Current = System.BitConverter.ToInt16(PGN.Data, 3) * 0.1
+        Data2000.MyBatteries(BInstance).TempK = System.BitConverter.ToUInt16(PGN.Data, 5) * 0.01
+        Data2000.MyBatteries(BInstance).SID = PGN.Data(7)
+        Data2000.MyBatteries(BInstance).Timestamp = DateTime.UtcNow
     End Sub
 
     Public Sub set129284Data(PGN As sN2KMsg)
@@ -70,22 +69,22 @@ Public Module PGNtoData
         End If
 
 
-        MyNavData.SID = PGN.Data(0)
-        MyNavData.DTW = System.BitConverter.ToUInt32(PGN.Data, 1) * 0.01
-        MyNavData.BearingMag = BitValue(1, PGN.Data(5)) + BitValue(2, PGN.Data(5)) * 2
-        MyNavData.perpXd = BitValue(3, PGN.Data(5)) + BitValue(4, PGN.Data(5)) * 2
-        MyNavData.CircEntered = BitValue(5, PGN.Data(5)) + BitValue(6, PGN.Data(5)) * 2
-        MyNavData.CalcType = BitValue(7, PGN.Data(5)) + BitValue(8, PGN.Data(5)) * 2
-        MyNavData.ETA = System.BitConverter.ToUInt32(PGN.Data, 6) * 0.0001
-        MyNavData.ETdate = System.BitConverter.ToUInt16(PGN.Data, 10)
-        MyNavData.BOTD = System.BitConverter.ToUInt16(PGN.Data, 12) * 0.0001
-        MyNavData.BPTD = System.BitConverter.ToUInt16(PGN.Data, 14) * 0.0001
-        MyNavData.LastWPID = System.BitConverter.ToUInt32(PGN.Data, 16)
-        MyNavData.WPID = System.BitConverter.ToUInt32(PGN.Data, 20)
-        MyNavData.WPlat = System.BitConverter.ToInt32(PGN.Data, 24) * 0.0000001
-        MyNavData.WPlong = System.BitConverter.ToInt32(PGN.Data, 28) * 0.0000001
-        MyNavData.WPVMG = System.BitConverter.ToInt16(PGN.Data, 32) * 0.01
-        MyNavData.Timestamp = DateTime.UtcNow
+        Data2000.MyNavData.SID = PGN.Data(0)
+        Data2000.MyNavData.DTW = System.BitConverter.ToUInt32(PGN.Data, 1) * 0.01
+        Data2000.MyNavData.BearingMag = BitValue(1, PGN.Data(5)) + BitValue(2, PGN.Data(5)) * 2
+        Data2000.MyNavData.perpXd = BitValue(3, PGN.Data(5)) + BitValue(4, PGN.Data(5)) * 2
+        Data2000.MyNavData.CircEntered = BitValue(5, PGN.Data(5)) + BitValue(6, PGN.Data(5)) * 2
+        Data2000.MyNavData.CalcType = BitValue(7, PGN.Data(5)) + BitValue(8, PGN.Data(5)) * 2
+        Data2000.MyNavData.ETA = System.BitConverter.ToUInt32(PGN.Data, 6) * 0.0001
+        Data2000.MyNavData.ETdate = System.BitConverter.ToUInt16(PGN.Data, 10)
+        Data2000.MyNavData.BOTD = System.BitConverter.ToUInt16(PGN.Data, 12) * 0.0001
+        Data2000.MyNavData.BPTD = System.BitConverter.ToUInt16(PGN.Data, 14) * 0.0001
+        Data2000.MyNavData.LastWPID = System.BitConverter.ToUInt32(PGN.Data, 16)
+        Data2000.MyNavData.WPID = System.BitConverter.ToUInt32(PGN.Data, 20)
+        Data2000.MyNavData.WPlat = System.BitConverter.ToInt32(PGN.Data, 24) * 0.0000001
+        Data2000.MyNavData.WPlong = System.BitConverter.ToInt32(PGN.Data, 28) * 0.0000001
+        Data2000.MyNavData.WPVMG = System.BitConverter.ToInt16(PGN.Data, 32) * 0.01
+        Data2000.MyNavData.Timestamp = DateTime.UtcNow
     End Sub
 
     Public Sub set129283Data(PGN As sN2KMsg)
@@ -98,11 +97,11 @@ Public Module PGNtoData
         End If
 
 
-        MyXTE.SID = PGN.Data(0)
-        MyXTE.XTEmode = PGN.Data(1) And 15
-        MyXTE.NavTerm = BitValue(7, PGN.Data(1)) + BitValue(8, PGN.Data(1)) * 2
-        MyXTE.XTE = System.BitConverter.ToInt32(PGN.Data, 2) * 0.01
-        MyXTE.Timestamp = DateTime.UtcNow
+        Data2000.MyXTE.SID = PGN.Data(0)
+        Data2000.MyXTE.XTEmode = PGN.Data(1) And 15
+        Data2000.MyXTE.NavTerm = BitValue(7, PGN.Data(1)) + BitValue(8, PGN.Data(1)) * 2
+        Data2000.MyXTE.XTE = System.BitConverter.ToInt32(PGN.Data, 2) * 0.01
+        Data2000.MyXTE.Timestamp = DateTime.UtcNow
     End Sub
 
     Public Sub Set127505Data(PGN As sN2KMsg)
@@ -115,12 +114,12 @@ Public Module PGNtoData
             Dim type As Byte = (b And 240) / 16
 
 
-            MyTanks(instance).Name = FluidName(type)
-            MyTanks(instance).instance = instance
-            MyTanks(instance).Type = type
-            MyTanks(instance).Level = System.BitConverter.ToInt16(PGN.Data, 1) * 0.004
-            MyTanks(instance).Capacity = System.BitConverter.ToUInt32(PGN.Data, 3) * 0.0001
-            MyTanks(instance).Timestamp = DateTime.UtcNow
+            Data2000.MyTanks(instance).Name = FluidName(type)
+            Data2000.MyTanks(instance).instance = instance
+            Data2000.MyTanks(instance).Type = type
+            Data2000.MyTanks(instance).Level = System.BitConverter.ToInt16(PGN.Data, 1) * 0.004
+            Data2000.MyTanks(instance).Capacity = System.BitConverter.ToUInt32(PGN.Data, 3) * 0.0001
+            Data2000.MyTanks(instance).Timestamp = DateTime.UtcNow
 
 
         Catch ex As Exception
@@ -140,10 +139,10 @@ Public Module PGNtoData
         End If
 
 
-        MyDepth.SID = PGN.Data(0)
-        MyDepth.depth = System.BitConverter.ToUInt32(PGN.Data, 1) * 0.01
-        MyDepth.offset = System.BitConverter.ToInt16(PGN.Data, 5) * 0.001
-        MyDepth.Timestamp = DateTime.UtcNow
+        Data2000.MyDepth.SID = PGN.Data(0)
+        Data2000.MyDepth.depth = System.BitConverter.ToUInt32(PGN.Data, 1) * 0.01
+        Data2000.MyDepth.offset = System.BitConverter.ToInt16(PGN.Data, 5) * 0.001
+        Data2000.MyDepth.Timestamp = DateTime.UtcNow
 
     End Sub
 
@@ -159,15 +158,15 @@ Public Module PGNtoData
 
 
 
-        MyMagVar.SID = PGN.Data(0)
-        MyMagVar.Source = PGN.Data(1)
-        MyMagVar.day = System.BitConverter.ToUInt16(PGN.Data, 2)
-        MyMagVar.Variation = System.BitConverter.ToInt16(PGN.Data, 4) * 0.0001
-        MyHeading.Variation = MyMagVar.Variation
+        Data2000.MyMagVar.SID = PGN.Data(0)
+        Data2000.MyMagVar.Source = PGN.Data(1)
+        Data2000.MyMagVar.day = System.BitConverter.ToUInt16(PGN.Data, 2)
+        Data2000.MyMagVar.Variation = System.BitConverter.ToInt16(PGN.Data, 4) * 0.0001
+        Data2000.MyHeading.Variation = Data2000.MyMagVar.Variation
 
 
-        MyMagVar.Timestamp = DateTime.UtcNow
-        MyHeading.Timestamp = DateTime.UtcNow
+        Data2000.MyMagVar.Timestamp = DateTime.UtcNow
+        Data2000.MyHeading.Timestamp = DateTime.UtcNow
     End Sub
 
 
@@ -175,13 +174,13 @@ Public Module PGNtoData
 
         Dim EngineNumber As Integer = PGN.Data(0)
         If EngineNumber > 1 Then Exit Sub
-        MyEngines(EngineNumber).EngNum = EngineNumber
-        MyEngines(EngineNumber).RPM = System.BitConverter.ToUInt16(PGN.Data, 1) * 0.25
-        MyEngines(EngineNumber).Boost = System.BitConverter.ToUInt16(PGN.Data, 3) * 100
-        MyEngines(EngineNumber).Tilt = PGN.Data(5)
-        If MyEngines(EngineNumber).Tilt > 0 Then TiltPresent = True
+        Data2000.MyEngines(EngineNumber).EngNum = EngineNumber
+        Data2000.MyEngines(EngineNumber).RPM = System.BitConverter.ToUInt16(PGN.Data, 1) * 0.25
+        Data2000.MyEngines(EngineNumber).Boost = System.BitConverter.ToUInt16(PGN.Data, 3) * 100
+        Data2000.MyEngines(EngineNumber).Tilt = PGN.Data(5)
+        If Data2000.MyEngines(EngineNumber).Tilt > 0 Then TiltPresent = True
 
-        MyEngines(EngineNumber).RPMTimestamp = DateTime.UtcNow
+        Data2000.MyEngines(EngineNumber).RPMTimestamp = DateTime.UtcNow
     End Sub
 
     Public Sub Set127489Data(PGN As sN2KMsg)
@@ -192,22 +191,22 @@ Public Module PGNtoData
 
 
 
-        MyEngines(EngineNumber).OilPress = System.BitConverter.ToUInt16(PGN.Data, 1) * 100 'Hg
-        MyEngines(EngineNumber).OilTemp = System.BitConverter.ToUInt16(PGN.Data, 3) * 0.1 'K
-        MyEngines(EngineNumber).EngineTemp = System.BitConverter.ToUInt16(PGN.Data, 5) * 0.01 'K
-        MyEngines(EngineNumber).Voltage = System.BitConverter.ToUInt16(PGN.Data, 7) * 0.01 'V
-        MyEngines(EngineNumber).FuelRate = System.BitConverter.ToUInt16(PGN.Data, 9) * 0.0001 'm3/s
-        MyEngines(EngineNumber).RunTime = System.BitConverter.ToUInt32(PGN.Data, 11) 'seconds
-        MyEngines(EngineNumber).CoolantPress = System.BitConverter.ToUInt16(PGN.Data, 15) * 100 'Hg
+        Data2000.MyEngines(EngineNumber).OilPress = System.BitConverter.ToUInt16(PGN.Data, 1) * 100 'Hg
+        Data2000.MyEngines(EngineNumber).OilTemp = System.BitConverter.ToUInt16(PGN.Data, 3) * 0.1 'K
+        Data2000.MyEngines(EngineNumber).EngineTemp = System.BitConverter.ToUInt16(PGN.Data, 5) * 0.01 'K
+        Data2000.MyEngines(EngineNumber).Voltage = System.BitConverter.ToUInt16(PGN.Data, 7) * 0.01 'V
+        Data2000.MyEngines(EngineNumber).FuelRate = System.BitConverter.ToUInt16(PGN.Data, 9) * 0.0001 'm3/s
+        Data2000.MyEngines(EngineNumber).RunTime = System.BitConverter.ToUInt32(PGN.Data, 11) 'seconds
+        Data2000.MyEngines(EngineNumber).CoolantPress = System.BitConverter.ToUInt16(PGN.Data, 15) * 100 'Hg
 
 
-        MyEngines(EngineNumber).FuelPress = System.BitConverter.ToUInt16(PGN.Data, 17) * 1000 'Hg
+        Data2000.MyEngines(EngineNumber).FuelPress = System.BitConverter.ToUInt16(PGN.Data, 17) * 1000 'Hg
 
-        MyEngines(EngineNumber).Status1 = System.BitConverter.ToUInt16(PGN.Data, 20)
-        MyEngines(EngineNumber).Status2 = System.BitConverter.ToUInt16(PGN.Data, 22)
-        MyEngines(EngineNumber).pctLoad = PGN.Data(24)
-        MyEngines(EngineNumber).pctTorque = PGN.Data(25)
-        MyEngines(EngineNumber).Timestamp = DateTime.UtcNow
+        Data2000.MyEngines(EngineNumber).Status1 = System.BitConverter.ToUInt16(PGN.Data, 20)
+        Data2000.MyEngines(EngineNumber).Status2 = System.BitConverter.ToUInt16(PGN.Data, 22)
+        Data2000.MyEngines(EngineNumber).pctLoad = PGN.Data(24)
+        Data2000.MyEngines(EngineNumber).pctTorque = PGN.Data(25)
+        Data2000.MyEngines(EngineNumber).Timestamp = DateTime.UtcNow
 
     End Sub
 
@@ -228,9 +227,9 @@ Public Module PGNtoData
         If Math.Abs(l) > 90 Then Exit Sub ' data corrupt (15Feb2020)
 
 
-        MyGPSLL.latitude = l
-        MyGPSLL.longitude = System.BitConverter.ToInt32(PGN.Data, 4) * 0.0000001
-        MyGPSLL.Timestamp = DateTime.UtcNow
+        Data2000.MyGPSLL.latitude = l
+        Data2000.MyGPSLL.longitude = System.BitConverter.ToInt32(PGN.Data, 4) * 0.0000001
+        Data2000.MyGPSLL.Timestamp = DateTime.UtcNow
 
     End Sub
 
@@ -245,13 +244,13 @@ Public Module PGNtoData
         End If
 
 
-        MyGPSCourse.SID = PGN.Data(0)
+        Data2000.MyGPSCourse.SID = PGN.Data(0)
 
-        If MyGPSCourse.SID > 252 Then Exit Sub
-        MyGPSCourse.Ref = PGN.Data(1)
-        MyGPSCourse.COG = System.BitConverter.ToUInt16(PGN.Data, 2) * 0.0001
-        MyGPSCourse.SOG = System.BitConverter.ToUInt16(PGN.Data, 4) * 0.01
-        MyGPSCourse.Timestamp = DateTime.UtcNow
+        If Data2000.MyGPSCourse.SID > 252 Then Exit Sub
+        Data2000.MyGPSCourse.Ref = PGN.Data(1)
+        Data2000.MyGPSCourse.COG = System.BitConverter.ToUInt16(PGN.Data, 2) * 0.0001
+        Data2000.MyGPSCourse.SOG = System.BitConverter.ToUInt16(PGN.Data, 4) * 0.01
+        Data2000.MyGPSCourse.Timestamp = DateTime.UtcNow
 
     End Sub
 
@@ -267,16 +266,16 @@ Public Module PGNtoData
 
         Dim TS As Double
 
-        MyDate.SID = PGN.Data(0)
-        If MyDate.SID > 252 Then Exit Sub
+        Data2000.MyDate.SID = PGN.Data(0)
+        If Data2000.MyDate.SID > 252 Then Exit Sub
 
 
-        MyDate.Source = PGN.Data(1)
+        Data2000.MyDate.Source = PGN.Data(1)
 
         Try
             If PGN.Data(2) < 255 Then
                 TS = (System.BitConverter.ToUInt16(PGN.Data, 2) * 86400) + System.BitConverter.ToUInt32(PGN.Data, 4) * 0.0001
-                MyDate.timestamp = ConvertUnixTime(TS)
+                Data2000.MyDate.timestamp = ConvertUnixTime(TS)
             Else
 
                 TS = ConvertToUnixTimestamp(Now.ToUniversalTime)
@@ -284,7 +283,7 @@ Public Module PGNtoData
 
             End If
 
-            MyDate.timestamp = ConvertUnixTime(TS)
+            Data2000.MyDate.timestamp = ConvertUnixTime(TS)
 
 
         Catch : End Try
@@ -304,7 +303,7 @@ Public Module PGNtoData
 
         Dim tempsingle As Single = 0
 
-        MyWind.SID = PGN.Data(0)
+        Data2000.MyWind.SID = PGN.Data(0)
         Dim refer As Byte = CByte((PGN.Data(5) And 1) + (PGN.Data(5) And 2) + (PGN.Data(5) And 4))
 
         If refer <> 2 Then Exit Sub
@@ -314,12 +313,12 @@ Public Module PGNtoData
 
         tempsingle = System.BitConverter.ToUInt16(PGN.Data, 1) * 0.01
 
-        MyWind.Speed = tempsingle
+        Data2000.MyWind.Speed = tempsingle
         tempsingle = System.BitConverter.ToUInt16(PGN.Data, 3) * 0.0001
-        MyWind.RawAngle = tempsingle
-        MyWind.CorrectAngle = -1
+        Data2000.MyWind.RawAngle = tempsingle
+        Data2000.MyWind.CorrectAngle = -1
         Wind306found = True ' we'll use this value from Transducer.
-        MyWind.Timestamp = DateTime.UtcNow
+        Data2000.MyWind.Timestamp = DateTime.UtcNow
 
 
     End Sub
@@ -345,11 +344,11 @@ Public Module PGNtoData
 
         tempsingle = System.BitConverter.ToUInt16(PGN.Data, 15) * 0.01
 
-        MyWind.Speed = tempsingle
+        Data2000.MyWind.Speed = tempsingle
         tempsingle = System.BitConverter.ToUInt16(PGN.Data, 17) * 0.0001
-        MyWind.RawAngle = tempsingle
-        MyWind.CorrectAngle = -1
-        MyWind.Timestamp = DateTime.UtcNow
+        Data2000.MyWind.RawAngle = tempsingle
+        Data2000.MyWind.CorrectAngle = -1
+        Data2000.MyWind.Timestamp = DateTime.UtcNow
 
     End Sub
 
@@ -364,20 +363,20 @@ Public Module PGNtoData
         End If
 
 
-        MyEnviron.SID = PGN.Data(0)
+        Data2000.MyEnviron.SID = PGN.Data(0)
         If Found311WaterTemp = False Then
-            MyEnviron.Water = System.BitConverter.ToUInt16(PGN.Data, 1) * 0.01
-            MyEnviron.WaterTime = DateTime.UtcNow
+            Data2000.MyEnviron.Water = System.BitConverter.ToUInt16(PGN.Data, 1) * 0.01
+            Data2000.MyEnviron.WaterTime = DateTime.UtcNow
         End If
 
         If Found311AirTemp = False Then
-            MyEnviron.Ambient = System.BitConverter.ToUInt16(PGN.Data, 3) * 0.01
-            MyEnviron.AmbTime = DateTime.UtcNow
+            Data2000.MyEnviron.Ambient = System.BitConverter.ToUInt16(PGN.Data, 3) * 0.01
+            Data2000.MyEnviron.AmbTime = DateTime.UtcNow
         End If
 
         If Found311Bar = False Then
-            MyEnviron.Bar = System.BitConverter.ToUInt16(PGN.Data, 5)  ' *0.1 = hPa and mbars
-            MyEnviron.BarTime = DateTime.UtcNow
+            Data2000.MyEnviron.Bar = System.BitConverter.ToUInt16(PGN.Data, 5)  ' *0.1 = hPa and mbars
+            Data2000.MyEnviron.BarTime = DateTime.UtcNow
         End If
 
     End Sub
@@ -393,26 +392,26 @@ Public Module PGNtoData
         End If
 
 
-        MyEnviron.SID = PGN.Data(0)
+        Data2000.MyEnviron.SID = PGN.Data(0)
 
         Dim hum As Byte = CByte((PGN.Data(1) And 1) + (PGN.Data(1) And 2) + (PGN.Data(1) And 4) + (PGN.Data(1) And 8) + (PGN.Data(1) And 16) + (PGN.Data(1) And 32))
 
         If hum = 1 Then ' temperature actual
-            MyEnviron.Ambient = System.BitConverter.ToUInt16(PGN.Data, 2) * 0.01
+            Data2000.MyEnviron.Ambient = System.BitConverter.ToUInt16(PGN.Data, 2) * 0.01
             Found311AirTemp = True
-            MyEnviron.AmbTime = DateTime.UtcNow
+            Data2000.MyEnviron.AmbTime = DateTime.UtcNow
         ElseIf hum = 0 Then
-            MyEnviron.Water = System.BitConverter.ToUInt16(PGN.Data, 2) * 0.01
+            Data2000.MyEnviron.Water = System.BitConverter.ToUInt16(PGN.Data, 2) * 0.01
             Found311WaterTemp = True
-            MyEnviron.WaterTime = DateTime.UtcNow
+            Data2000.MyEnviron.WaterTime = DateTime.UtcNow
         End If
 
         Dim press As UInt16 = System.BitConverter.ToUInt16(PGN.Data, 6)
 
         If press > 0 Then
-            MyEnviron.Bar = press
+            Data2000.MyEnviron.Bar = press
             Found311Bar = True
-            MyEnviron.BarTime = DateTime.UtcNow
+            Data2000.MyEnviron.BarTime = DateTime.UtcNow
         End If
 
 
@@ -427,18 +426,18 @@ Public Module PGNtoData
             If PGN.SrcAddr <> Env312Source Then Exit Sub
         End If
 
-        MyEnviron.SID = PGN.Data(0)
+        Data2000.MyEnviron.SID = PGN.Data(0)
         Dim tp As Byte = PGN.Data(1)
         Select Case PGN.Data(2)
             Case 1
                 If Found311AirTemp = False Then
-                    MyEnviron.Ambient = System.BitConverter.ToUInt16(PGN.Data, 3) * 0.01
-                    MyEnviron.AmbTime = DateTime.UtcNow
+                    Data2000.MyEnviron.Ambient = System.BitConverter.ToUInt16(PGN.Data, 3) * 0.01
+                    Data2000.MyEnviron.AmbTime = DateTime.UtcNow
                 End If
             Case 0
                 If Found311WaterTemp = False Then
-                    MyEnviron.Water = System.BitConverter.ToUInt16(PGN.Data, 3) * 0.01
-                    MyEnviron.WaterTime = DateTime.UtcNow
+                    Data2000.MyEnviron.Water = System.BitConverter.ToUInt16(PGN.Data, 3) * 0.01
+                    Data2000.MyEnviron.WaterTime = DateTime.UtcNow
                 End If
 
         End Select
@@ -456,7 +455,7 @@ Public Module PGNtoData
         End If
 
 
-        MyEnviron.SID = PGN.Data(0)
+        Data2000.MyEnviron.SID = PGN.Data(0)
         Dim Type As Byte = PGN.Data(1) 'called instance in n2k docs
         Dim PressSource As Byte = PGN.Data(2)
 
@@ -465,8 +464,8 @@ Public Module PGNtoData
             Case 0
                 If Found311Bar = False Then
                     Dim press As Integer = System.BitConverter.ToInt32(PGN.Data, 3)
-                    MyEnviron.Bar = press * 0.001
-                    MyEnviron.BarTime = DateTime.UtcNow
+                    Data2000.MyEnviron.Bar = press * 0.001
+                    Data2000.MyEnviron.BarTime = DateTime.UtcNow
                 End If
             Case Else
                 ' we don't catch other types of data
@@ -487,14 +486,14 @@ Public Module PGNtoData
 
         Dim TempSpeed As Single
 
-        MyBoatSpeed.sid = PGN.Data(0)
+        Data2000.MyBoatSpeed.sid = PGN.Data(0)
         TempSpeed = System.BitConverter.ToUInt16(PGN.Data, 1) * 0.01
-        MyBoatSpeed.RawSpeed = TempSpeed
-        MyBoatSpeed.CorrectedSpeed = -1
-        MyBoatSpeed.NotUsed1 = System.BitConverter.ToUInt16(PGN.Data, 3) * 0.01
-        MyBoatSpeed.SensorType = PGN.Data(5)
-        MyBoatSpeed.Resv = System.BitConverter.ToUInt16(PGN.Data, 6)
-        MyBoatSpeed.Timestamp = DateTime.UtcNow
+        Data2000.MyBoatSpeed.RawSpeed = TempSpeed
+        Data2000.MyBoatSpeed.CorrectedSpeed = -1
+        Data2000.MyBoatSpeed.NotUsed1 = System.BitConverter.ToUInt16(PGN.Data, 3) * 0.01
+        Data2000.MyBoatSpeed.SensorType = PGN.Data(5)
+        Data2000.MyBoatSpeed.Resv = System.BitConverter.ToUInt16(PGN.Data, 6)
+        Data2000.MyBoatSpeed.Timestamp = DateTime.UtcNow
 
     End Sub
 
@@ -515,7 +514,7 @@ Public Module PGNtoData
         time2 = System.BitConverter.ToUInt32(PGN.Data, 10)    ' can choose trip later if coded.
 
 
-        MyBoatSpeed.ODO = time1
+        Data2000.MyBoatSpeed.ODO = time1
 
 
     End Sub
@@ -528,35 +527,35 @@ Public Module PGNtoData
         GenNumber = PGN.Data(0)
         Numlines = PGN.Data(1)
 
-        If GenNumber > UBound(MyGenerators) Then Exit Sub
+        If GenNumber > UBound(Data2000.MyGenerators) Then Exit Sub
         If 2 + Numlines * 18 > PGN.Data.Length Then Exit Sub
 
-        MyGenerators(GenNumber).Instance = GenNumber
-        MyGenerators(GenNumber).Numlines = Numlines
-        MyGenerators(GenNumber).Timestamp = DateTime.UtcNow
-        ReDim MyGenerators(GenNumber).Lines(Numlines)
+        Data2000.MyGenerators(GenNumber).Instance = GenNumber
+        Data2000.MyGenerators(GenNumber).Numlines = Numlines
+        Data2000.MyGenerators(GenNumber).Timestamp = DateTime.UtcNow
+        ReDim Data2000.MyGenerators(GenNumber).Lines(Numlines)
 
 
         SourceInstance = 2
 
         For zz As Integer = 1 To Numlines
-            MyGenerators(GenNumber).Lines(zz).LineNum = BitValue(1, PGN.Data(SourceInstance)) + BitValue(2, PGN.Data(SourceInstance)) * 2
-            MyGenerators(GenNumber).Lines(zz).WaveForm = BitValue(3, PGN.Data(SourceInstance)) + BitValue(4, PGN.Data(SourceInstance)) * 2 + BitValue(5, PGN.Data(SourceInstance)) * 4
+            Data2000.MyGenerators(GenNumber).Lines(zz).LineNum = BitValue(1, PGN.Data(SourceInstance)) + BitValue(2, PGN.Data(SourceInstance)) * 2
+            Data2000.MyGenerators(GenNumber).Lines(zz).WaveForm = BitValue(3, PGN.Data(SourceInstance)) + BitValue(4, PGN.Data(SourceInstance)) * 2 + BitValue(5, PGN.Data(SourceInstance)) * 4
 
             SourceInstance = SourceInstance + 1
-            MyGenerators(GenNumber).Lines(zz).Voltage = System.BitConverter.ToUInt16(PGN.Data, SourceInstance) * 0.01
+            Data2000.MyGenerators(GenNumber).Lines(zz).Voltage = System.BitConverter.ToUInt16(PGN.Data, SourceInstance) * 0.01
             SourceInstance = SourceInstance + 2
-            MyGenerators(GenNumber).Lines(zz).Current = System.BitConverter.ToUInt16(PGN.Data, SourceInstance) * 0.1
+            Data2000.MyGenerators(GenNumber).Lines(zz).Current = System.BitConverter.ToUInt16(PGN.Data, SourceInstance) * 0.1
             SourceInstance = SourceInstance + 2
-            MyGenerators(GenNumber).Lines(zz).Freq = System.BitConverter.ToUInt16(PGN.Data, SourceInstance) * 0.01
+            Data2000.MyGenerators(GenNumber).Lines(zz).Freq = System.BitConverter.ToUInt16(PGN.Data, SourceInstance) * 0.01
             SourceInstance = SourceInstance + 2
-            MyGenerators(GenNumber).Lines(zz).BreakSize = System.BitConverter.ToUInt16(PGN.Data, SourceInstance) * 0.1
+            Data2000.MyGenerators(GenNumber).Lines(zz).BreakSize = System.BitConverter.ToUInt16(PGN.Data, SourceInstance) * 0.1
             SourceInstance = SourceInstance + 2
-            MyGenerators(GenNumber).Lines(zz).PowerW = System.BitConverter.ToUInt32(PGN.Data, SourceInstance)
+            Data2000.MyGenerators(GenNumber).Lines(zz).PowerW = System.BitConverter.ToUInt32(PGN.Data, SourceInstance)
             SourceInstance = SourceInstance + 4
-            MyGenerators(GenNumber).Lines(zz).VAR = System.BitConverter.ToUInt32(PGN.Data, SourceInstance)
+            Data2000.MyGenerators(GenNumber).Lines(zz).VAR = System.BitConverter.ToUInt32(PGN.Data, SourceInstance)
             SourceInstance = SourceInstance + 4
-            MyGenerators(GenNumber).Lines(zz).PowerFactor = PGN.Data(SourceInstance) * 0.01
+            Data2000.MyGenerators(GenNumber).Lines(zz).PowerFactor = PGN.Data(SourceInstance) * 0.01
             SourceInstance = SourceInstance + 1
         Next
 
@@ -567,13 +566,13 @@ Public Module PGNtoData
 
 
         InvChrger = PGN.Data(0)
-        If InvChrger > UBound(MyInverters) Then Exit Sub
-        MyInverters(InvChrger).ACinstance = PGN.Data(1)
-        MyInverters(InvChrger).DCinstance = PGN.Data(2)
+        If InvChrger > UBound(Data2000.MyInverters) Then Exit Sub
+        Data2000.MyInverters(InvChrger).ACinstance = PGN.Data(1)
+        Data2000.MyInverters(InvChrger).DCinstance = PGN.Data(2)
 
-        MyInverters(InvChrger).State = BitValue(1, PGN.Data(3)) + BitValue(2, PGN.Data(3)) * 2 + BitValue(3, PGN.Data(3)) * 4 + BitValue(4, PGN.Data(3)) * 8 ' 4 bits
-        MyInverters(InvChrger).Enabled = BitValue(5, PGN.Data(3)) + BitValue(6, PGN.Data(3)) * 2 ' 2 bits 0,1, or 3 error)
-        MyInverters(InvChrger).Timestamp = DateTime.UtcNow
+        Data2000.MyInverters(InvChrger).State = BitValue(1, PGN.Data(3)) + BitValue(2, PGN.Data(3)) * 2 + BitValue(3, PGN.Data(3)) * 4 + BitValue(4, PGN.Data(3)) * 8 ' 4 bits
+        Data2000.MyInverters(InvChrger).Enabled = BitValue(5, PGN.Data(3)) + BitValue(6, PGN.Data(3)) * 2 ' 2 bits 0,1, or 3 error)
+        Data2000.MyInverters(InvChrger).Timestamp = DateTime.UtcNow
     End Sub
 
     Public Sub Set127250Data(PGN As sN2KMsg)
@@ -590,22 +589,22 @@ Public Module PGNtoData
         Dim tempvar As Single
         Dim tempdbl As Double
 
-        MyHeading.SID = PGN.Data(0)
+        Data2000.MyHeading.SID = PGN.Data(0)
         tempsingle = System.BitConverter.ToUInt16(PGN.Data, 1) * 0.0001
-        MyHeading.RawHDG = tempsingle
-        MyHeading.CorrectHDG = -1
+        Data2000.MyHeading.RawHDG = tempsingle
+        Data2000.MyHeading.CorrectHDG = -1
 
-        MyHeading.deviation = System.BitConverter.ToInt16(PGN.Data, 3) * 0.0001
+        Data2000.MyHeading.deviation = System.BitConverter.ToInt16(PGN.Data, 3) * 0.0001
 
         tempvar = System.BitConverter.ToInt16(PGN.Data, 5) * 0.0001
 
         tempdbl = tempvar
         Dim test As Double = Degrees(tempdbl) 'assumes radians are being passed in 'desired degrees
         tempvar = tempdbl
-        If Math.Abs(test) < 200 Then MyHeading.Variation = tempvar
-        MyHeading.ref = BitValue(1, PGN.Data(7)) + BitValue(2, PGN.Data(7)) * 2
+        If Math.Abs(test) < 200 Then Data2000.MyHeading.Variation = tempvar
+        Data2000.MyHeading.ref = BitValue(1, PGN.Data(7)) + BitValue(2, PGN.Data(7)) * 2
 
-        MyHeading.Timestamp = DateTime.UtcNow
+        Data2000.MyHeading.Timestamp = DateTime.UtcNow
     End Sub
 
 
@@ -620,11 +619,11 @@ Public Module PGNtoData
         End If
 
 
-        MyAttitude.SID = PGN.Data(0)
-        MyAttitude.Yaw = System.BitConverter.ToUInt16(PGN.Data, 1) * 0.0001
-        MyAttitude.Pitch = System.BitConverter.ToInt16(PGN.Data, 3) * 0.0001
-        MyAttitude.Roll = System.BitConverter.ToInt16(PGN.Data, 5) * 0.0001
-        MyAttitude.Timestamp = DateTime.UtcNow
+        Data2000.MyAttitude.SID = PGN.Data(0)
+        Data2000.MyAttitude.Yaw = System.BitConverter.ToUInt16(PGN.Data, 1) * 0.0001
+        Data2000.MyAttitude.Pitch = System.BitConverter.ToInt16(PGN.Data, 3) * 0.0001
+        Data2000.MyAttitude.Roll = System.BitConverter.ToInt16(PGN.Data, 5) * 0.0001
+        Data2000.MyAttitude.Timestamp = DateTime.UtcNow
 
     End Sub
 
