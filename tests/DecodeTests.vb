@@ -4,7 +4,7 @@ Imports Xunit
 Public Class DecodeTests
     <Fact>
     Public Sub ReceivedDepthPgnLandsInData2000()
-        Dim msg As New NMEA2000_Datatypes.sN2KMsg With {.PGN = 128267, .SrcAddr = 35, .Length = 8,
+        Dim msg As New NMEA2000_Datatypes.sN2KMsg With {.PGN = 128267, .Length = 8,
             .Data = New Byte() {7, &H4E, &H4, 0, 0, &HF4, &H1, &HFF}}
         PGNtoData.ExtractPGNdata(msg)
         Assert.Equal(11.02, PGNcommon.Data2000.MyDepth.depth, 6)
