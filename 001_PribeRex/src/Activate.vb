@@ -10,6 +10,10 @@ Public Module Activate
     Public GlobalFont As New FontFamily("Arial Black")
     Public myBorderBack As SolidColorBrush = Brushes.Black
     Public MyAccent As SolidColorBrush = Brushes.Aqua
+    ' Value text, caption text and target marker of the WindGauge (read through x:Static).
+    Public MyValue As SolidColorBrush = Brushes.White
+    Public MyLabel As SolidColorBrush = Brushes.LightGray
+    Public MyTarget As SolidColorBrush = Brushes.Orange
 
     ''' <summary>
     ''' Only the exact code activates. Any other code clears the flag but keeps the current shared
