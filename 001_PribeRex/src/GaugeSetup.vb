@@ -218,7 +218,7 @@ Public Module GaugeSetup
             g.ticsperdiv = 5
             ' The alarm at 125 lies inside the 120 to 150 red zone. The span of 100 over 4
             ' divisions gives 25 per division.
-            g.alarmlevel = 125
+            g.AlarmHigh = 125
             g.needlevalue = 50
 
         Else
@@ -236,7 +236,7 @@ Public Module GaugeSetup
             ' A span of 200 over 5 divisions gives 40 per division.
             g.majordivs = 5
             g.ticsperdiv = 4
-            g.alarmlevel = 250
+            g.AlarmHigh = 250
             g.needlevalue = 120
 
         End If
@@ -265,7 +265,7 @@ Public Module GaugeSetup
             ' A span of 90 over 6 divisions gives 15 per division.
             g.majordivs = 6
             g.ticsperdiv = 3
-            g.alarmlevel = 250
+            g.AlarmHigh = 250
             g.needlevalue = 40
         Else
             g.minvalue = 100
@@ -279,7 +279,7 @@ Public Module GaugeSetup
             ' A span of 160 over 4 divisions gives 40 per division.
             g.majordivs = 4
             g.ticsperdiv = 4
-            g.alarmlevel = 240
+            g.AlarmHigh = 240
             g.needlevalue = 100
         End If
 
@@ -310,7 +310,7 @@ Public Module GaugeSetup
             g.blueareaMin = 0
             g.majordivs = 7
             g.ticsperdiv = 2
-            g.alarmlevel = 10
+            g.AlarmLow = 10
             g.needlevalue = 0
         Else
             g.minvalue = 0
@@ -323,7 +323,7 @@ Public Module GaugeSetup
             g.blueareaMin = 0
             g.majordivs = 4
             g.ticsperdiv = 5
-            g.alarmlevel = 1
+            g.AlarmLow = 1
             g.needlevalue = 0
         End If
 
@@ -353,7 +353,7 @@ Public Module GaugeSetup
             ' inside the 0 to 50 red zone.
             g.majordivs = 5
             g.ticsperdiv = 10
-            g.alarmlevel = 40
+            g.AlarmLow = 40
             g.needlevalue = 0
         Else
             g.minvalue = 0
@@ -367,7 +367,7 @@ Public Module GaugeSetup
             g.majordivs = 4
             g.ticsperdiv = 10
             ' The alarm equals the top of the 0 to 5 red zone.
-            g.alarmlevel = 5
+            g.AlarmLow = 5
             g.needlevalue = 0
         End If
     End Sub
