@@ -1,8 +1,8 @@
 Imports System.Windows.Controls
 Imports System.Windows.Media.Animation
 Partial Public Class GL
-    Dim Animate As DoubleAnimation
-    Dim rb As RepeatBehavior
+    Dim Animate As New DoubleAnimation
+    Dim rb As New RepeatBehavior(1)
 
     Public Property GlowOn As Boolean
         Get

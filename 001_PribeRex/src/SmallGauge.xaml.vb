@@ -63,7 +63,7 @@ Public Class SmallGauge
         Get
             ' Reflects the light as last set by NeedleValue; changing AlarmLow or AlarmHigh alone
             ' does not update it.
-            Return Light1.Lit
+            Return Light1.GlowOn
         End Get
     End Property
 
@@ -159,12 +159,12 @@ Public Class SmallGauge
             ' this order must stay. Because the value is already clamped, an AlarmLow below
             ' MinValue or an AlarmHigh above MaxValue can never fire.
             If (needleValueL <= AlarmLowL) Then
-                Light1.Lit = True
+                Light1.GlowOn = True
             Else
-                Light1.Lit() = False
+                Light1.GlowOn() = False
             End If
             If (needleValueL >= AlarmHighL) Then
-                Light1.Lit = True
+                Light1.GlowOn = True
             End If
             dialchange = True
                 Call drawpointer()
