@@ -318,7 +318,7 @@ Partial Public Class SuperSailW
             hexBorderGrid.Height = tp1
             hexBorderGrid.Width = tp1
             hexBorderGrid.StrokeThickness = 3
-            hexBorderGrid.Stroke = Activate.MyAccent()
+            hexBorderGrid.Stroke = Activate.MyAccent
             DialFace.Children.Add(hexBorderGrid)
         Next
 

@@ -27,8 +27,8 @@ Module zoomer
     Sub StartMaximize(ByVal myform As Window)
         obz = myform
         Dim mypoint As System.Drawing.Point = Nothing
-        SizeForm.Width = obz.Size.width
-        SizeForm.Height = obz.Size.width
+        SizeForm.Width = obz.Width
+        SizeForm.Height = obz.Width
         mypoint.X = 0
         mypoint.Y = 0
         SizeForm.WindowStyle = WindowStyle.None
