@@ -1,0 +1,2 @@
+Class App
+End Class
