@@ -41,8 +41,10 @@ Public Module Make0183
             min = .Minute
             sec = .Second
             msec = .Millisecond
+            ' The year field is two digits, Year minus 2000.
+            mstr = CommonStuff.USformat(.Day, "00") & CommonStuff.USformat(.Month, "00") & CommonStuff.USformat(.Year - 2000, "00")
         End With
-        mystr = CommonStuff.USformat(hour, "00") & CommonStuff.USformat(min, "00") & CommonStuff.USformat(sec, "00") & "." & CommonStuff.USformat(msec, "00") & ","
+        mystr = CommonStuff.USformat(hour, "00") & CommonStuff.USformat(min, "00") & CommonStuff.USformat(sec, "00") & "." & CommonStuff.USformat(msec, "000") & ","
         rs = rs & mystr & "A,"
         val = Math.Abs(LL.latitude)
         deg = Int(val)
@@ -52,7 +54,7 @@ Public Module Make0183
         val = Math.Abs(LL.longitude)
         deg = Int(val)
         mins = val * 60 - deg * 60
-        rs = rs & CommonStuff.USformat(deg, "00") & CommonStuff.USformat(mins, "00.00000") & "," & CommonStuff.EorW(LL.longitude) & ","
+        rs = rs & CommonStuff.USformat(deg, "000") & CommonStuff.USformat(mins, "00.00000") & "," & CommonStuff.EorW(LL.longitude) & ","
         rs = rs & CommonStuff.USformat(PribeRex.SCommonStuff.KnotsFromMS(course.SOG), "0.0") & ","
         ' Ref 0 uses COG as given, and any other value adds variation to it.
         If course.Ref = 0 Then
@@ -60,8 +62,6 @@ Public Module Make0183
         Else
             rs = rs & CommonStuff.USformat(PribeRex.SCommonStuff.DegreesTo360(course.COG + var.Variation), "0.0") & ","
         End If
-        ' The year field is two digits, Year minus 2000.
-        mstr = CommonStuff.USformat(DateTime.Today.Day, "00") & CommonStuff.USformat(DateTime.Today.Month, "00") & CommonStuff.USformat(DateTime.Today.Year - 2000, "00")
         rs = rs & mstr & "," & CommonStuff.USformat(System.Math.Abs(PribeRex.SCommonStuff.Degrees(var.Variation)), "0.00") & "," & CommonStuff.EorW(var.Variation)
         RMC0183 = AddChecksum(rs)
     End Function
@@ -207,21 +207,21 @@ Public Module Make0183
         Dim hour, min, sec As Integer, msec As Double, mystr As String
         mystr = ""
         val = Math.Abs(LL.latitude)
-        ' Whole degrees use format "0" with no zero padding, so 5.25 gives "515.00000".
+        ' Whole degrees take two digits for latitude and three for longitude, so 5.25 gives "0515.00000".
         deg = Int(val)
         mins = (val - deg) * 60
-        rs = rs & CommonStuff.USformat(deg, "0") & CommonStuff.USformat(mins, "00.00000") & "," & CommonStuff.NorS(LL.latitude) & ","
+        rs = rs & CommonStuff.USformat(deg, "00") & CommonStuff.USformat(mins, "00.00000") & "," & CommonStuff.NorS(LL.latitude) & ","
         val = Math.Abs(LL.longitude)
         deg = Int(val)
         mins = (val - deg) * 60
-        rs = rs & CommonStuff.USformat(deg, "0") & CommonStuff.USformat(mins, "00.00000") & "," & CommonStuff.EorW(LL.longitude) & ","
+        rs = rs & CommonStuff.USformat(deg, "000") & CommonStuff.USformat(mins, "00.00000") & "," & CommonStuff.EorW(LL.longitude) & ","
         With Date.UtcNow
             hour = .Hour
             min = .Minute
             sec = .Second
             msec = .Millisecond
         End With
-        mystr = CommonStuff.USformat(hour, "00") & CommonStuff.USformat(min, "00") & CommonStuff.USformat(sec, "00") & "." & CommonStuff.USformat(msec, "00") & ","
+        mystr = CommonStuff.USformat(hour, "00") & CommonStuff.USformat(min, "00") & CommonStuff.USformat(sec, "00") & "." & CommonStuff.USformat(msec, "000") & ","
         rs = rs & mystr & "A"
 
         Return AddChecksum(rs)
@@ -244,7 +244,7 @@ Public Module Make0183
         as1 = ""
         ' True heading is magnetic heading plus variation. Speed is given in both knots and km/h
         ' from the same m/s value.
-        as1 = CommonStuff.USformat(PribeRex.SCommonStuff.Degrees(InData.MyHeading.CorrectHDG + InData.MyHeading.Variation), "0.0") & ",T," & CommonStuff.USformat(PribeRex.SCommonStuff.Degrees(InData.MyHeading.CorrectHDG), "0.0") & ",M," & CommonStuff.USformat(PribeRex.SCommonStuff.KnotsFromMS(InData.MyBoatSpeed.CorrectedSpeed), "0.0") & ",N," & CommonStuff.USformat(PribeRex.SCommonStuff.KMHperMS(InData.MyBoatSpeed.CorrectedSpeed), "0.0") & ",K"
+        as1 = CommonStuff.USformat(PribeRex.SCommonStuff.DegreesTo360(InData.MyHeading.CorrectHDG + InData.MyHeading.Variation), "0.0") & ",T," & CommonStuff.USformat(PribeRex.SCommonStuff.Degrees(InData.MyHeading.CorrectHDG), "0.0") & ",M," & CommonStuff.USformat(PribeRex.SCommonStuff.KnotsFromMS(InData.MyBoatSpeed.CorrectedSpeed), "0.0") & ",N," & CommonStuff.USformat(PribeRex.SCommonStuff.KMHperMS(InData.MyBoatSpeed.CorrectedSpeed), "0.0") & ",K"
         rs = rs & as1
         Return AddChecksum(rs)
     End Function
@@ -437,7 +437,7 @@ Public Module Make0183
                     S2Data.MyXTE.XTE = 1000000
                 End If
                 If values(9) = "M" Then
-                    S2Data.MyNavData.BearingMag = 255
+                    S2Data.MyNavData.BearingMag = 1
                 Else
                     S2Data.MyNavData.BearingMag = 0
                 End If
