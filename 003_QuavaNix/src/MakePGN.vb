@@ -37,7 +37,7 @@ Public Module MakePGN
 
             Dim i As Integer
             Dim N As Integer = 2         'N denotes number of bytes
-            For i = 0 To G.Numlines
+            For i = 1 To G.Numlines
                 'Line Number/WaveForm
                 Msg.Data(N) = (G.Lines(i).LineNum + (G.Lines(i).WaveForm * 4) + 224)
                 N += 1
@@ -115,7 +115,7 @@ Public Module MakePGN
                 N += 1
 
                 'Power Factor
-                Msg.Data(N) = G.Lines(i).PowerFactor
+                Msg.Data(N) = G.Lines(i).PowerFactor * 100
                 N += 1
 
             Next
@@ -232,9 +232,12 @@ Public Module MakePGN
             P = System.BitConverter.GetBytes(SPD)
             Msg.Data(1) = P(0)
             Msg.Data(2) = P(1)
-            Msg.Data(3) = BS.SensorType
-            Msg.Data(4) = 255
-            Msg.Data(5) = 255
+            'Ground referenced speed
+            SPD = BS.NotUsed1 * 100
+            P = System.BitConverter.GetBytes(SPD)
+            Msg.Data(3) = P(0)
+            Msg.Data(4) = P(1)
+            Msg.Data(5) = BS.SensorType
 
             Msg.Length = 6
 
@@ -603,9 +606,9 @@ Public Module MakePGN
             Msg.Data(2) = P(1)
             Msg.Data(3) = P(2)
             Msg.Data(4) = P(3)
-            ' Each flag takes one bit: BearingMag is bit 0, perpXd bit 1, CircEntered bit 2 and
-            ' CalcType bit 3. Each must be 0 or 1, or it carries into the next flag.
-            Msg.Data(5) = N.BearingMag + (N.perpXd * 2) + (N.CircEntered * 4) + (N.CalcType * 8)
+            ' Each flag takes two bits: BearingMag is bits 0-1, perpXd bits 2-3, CircEntered bits 4-5
+            ' and CalcType bits 6-7. Each must be 0 to 3, or it carries into the next flag.
+            Msg.Data(5) = N.BearingMag + (N.perpXd * 4) + (N.CircEntered * 16) + (N.CalcType * 64)
             Dim ETA As UInt32
             ' Units are 0.0001 in a UInt32, so 3600 becomes 36,000,000.
             ETA = N.ETA * 10000
@@ -646,9 +649,8 @@ Public Module MakePGN
             Msg.Data(23) = P(3)
 
             Dim Wplat As Int32
-            ' These are copied without scaling, so WPlat and WPlong must arrive already in the
-            ' field's integer units.
-            Wplat = N.WPlat
+            ' Units are 1e-7 degree, as in 129025.
+            Wplat = N.WPlat * 10000000
             P = System.BitConverter.GetBytes(Wplat)
             Msg.Data(24) = P(0)
             Msg.Data(25) = P(1)
@@ -656,7 +658,7 @@ Public Module MakePGN
             Msg.Data(27) = P(3)
 
             Dim Wplong As Int32
-            Wplong = N.WPlong
+            Wplong = N.WPlong * 10000000
             P = System.BitConverter.GetBytes(Wplong)
             Msg.Data(28) = P(0)
             Msg.Data(29) = P(1)
@@ -781,19 +783,21 @@ Public Module MakePGN
             ' The clock is read here, not taken from D. D supplies only the SID.
             TS = ConvertToUnixTimestamp(System.DateTime.UtcNow)
             Dim DD As UInt16
-            ' TS is split on 86400: whole days go to DD and the remainder to TT. Int floors, so TS
-            ' = 1,000,000 gives DD = 11 and TT = 49,600.
+            ' TS is split on 86400: whole days go to DD and the remainder, in 0.0001 s, to TT. Int
+            ' floors, so TS = 1,000,000 gives DD = 11 and TT = 496,000,000 (49,600 s).
             DD = Int(TS / 86400)
             Dim P As Byte()
             P = System.BitConverter.GetBytes(DD)
             Msg.Data(2) = P(0)
             Msg.Data(3) = P(1)
             Dim TT As UInt32
-            TT = TS - (DD * 86400)
+            TT = (TS - (DD * 86400)) * 10000
             P = System.BitConverter.GetBytes(TT)
             Msg.Data(4) = P(0)
             Msg.Data(5) = P(1)
-            Msg.Length = 6
+            Msg.Data(6) = P(2)
+            Msg.Data(7) = P(3)
+            Msg.Length = 8
 
 
         Catch ex As Exception
