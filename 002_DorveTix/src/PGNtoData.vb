@@ -309,7 +309,7 @@ Public Module PGNtoData
         If refer <> 2 Then Exit Sub
 
 
-        If PGN.Data(1) = 255 Then Exit Sub
+        If System.BitConverter.ToUInt16(PGN.Data, 1) = 65535 Then Exit Sub
 
         tempsingle = System.BitConverter.ToUInt16(PGN.Data, 1) * 0.01
 
@@ -567,6 +567,7 @@ Public Module PGNtoData
 
         InvChrger = PGN.Data(0)
         If InvChrger > UBound(Data2000.MyInverters) Then Exit Sub
+        Data2000.MyInverters(InvChrger).Instance = InvChrger
         Data2000.MyInverters(InvChrger).ACinstance = PGN.Data(1)
         Data2000.MyInverters(InvChrger).DCinstance = PGN.Data(2)
 
@@ -715,6 +716,9 @@ Public Module PGNtoData
 
             Case 130314
                 Set130314Data(PGN)
+
+            Case 130323
+                set130323Data(PGN)
 
             Case 128259 '$PCDIN,01F502,00008008,01,7C,FF,FF,FF,FF,FF,FF,*5E
                 ' $PCDIN,01F802,000083Smt,01,32,00,FF,FF,FF,FF,04,00,*2E
