@@ -42,11 +42,16 @@ Public Class Sentence0183Tests
         Environment.SetEnvironmentVariable("TZ", If(Date.UtcNow.Hour >= 12, "Pacific/Kiritimati", "Etc/GMT+12"))
         TimeZoneInfo.ClearCachedData()
         Try
-            ' Start just after a second turns, so the milliseconds are below 100.
-            Do While Date.UtcNow.Millisecond >= 40 : Loop
-            Dim gll = Make0183.GLL0183(ll)
-            Dim rmc = Make0183.RMC0183(Date.UtcNow, New PGNcommon.GPSLL With {.latitude = -37.5, .longitude = 145.25}, course, var)
-            Dim utcDate = Date.UtcNow.ToString("ddMMyy")
+            ' Build just after a second turns, until both sentences fell below 100 ms.
+            Dim gll, rmc As String, t0, t1 As Date
+            Do
+                Do While Date.UtcNow.Millisecond >= 40 : Loop
+                t0 = Date.UtcNow
+                gll = Make0183.GLL0183(ll)
+                rmc = Make0183.RMC0183(t0, New PGNcommon.GPSLL With {.latitude = -37.5, .longitude = 145.25}, course, var)
+                t1 = Date.UtcNow
+            Loop Until t1.Second = t0.Second AndAlso t1.Millisecond < 100
+            Dim utcDate = t1.ToString("ddMMyy")
             Assert.Matches("^\$GPGLL,0515\.00000,N,00330\.00000,W,\d{6}\.0\d\d,A\*[0-9A-F]{2}$", gll)
             Assert.Equal(gll, Make0183.AddChecksum(gll))
             ' COG 30 with Ref 1 adds the variation of 15.
