@@ -44,7 +44,7 @@ Public Class IPhoneSender
     Public Sub SendBytes(Dbytes() As Byte)
         Try
             Client.Connect(MyIPstring, MyPort)
-
+            Client.Send(Dbytes, Dbytes.Length)
         Catch ex As Exception
 
         End Try
