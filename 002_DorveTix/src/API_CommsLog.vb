@@ -7,7 +7,7 @@ Friend Module API_CommsLog
     ' - handle   : Comms connection handle
     ' - filestem : Logfile name stem that will have date, time and suffix appended before it is created
     ' - enable   : Bit mask enabling logging of BST messaging
-    Public Declare Function ACommsLog_Enable Lib "ActisenseComms.dll" (ByVal Handle As Integer, ByRef FileStem As String, ByVal EnableMask As UInteger) As Integer
+    Public Declare Function ACommsLog_Enable Lib "ActisenseComms.dll" (ByVal Handle As Integer, ByVal FileStem As String, ByVal EnableMask As UInteger) As Integer
 
     '-------------------------------------------------------------------------------
     ' Masks to be used when enabling logging
