@@ -1,2 +1,0 @@
-Class App
-End Class
