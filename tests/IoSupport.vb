@@ -94,7 +94,7 @@ Public NotInheritable Class UdpCatch
 
     ''' <summary>A port free with the two after it, so that no UDPListen.Start reaches its "all
     ''' ports in use" message box.</summary>
-    Private Shared Function FreeUdpPort() As Integer
+    Friend Shared Function FreeUdpPort() As Integer
         For p As Integer = 47000 To 48000 Step 3
             Try
                 Using a As New UdpClient(p), b As New UdpClient(p + 1), c As New UdpClient(p + 2)

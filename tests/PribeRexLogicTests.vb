@@ -32,6 +32,8 @@ Public Class CommonMathTests
         Assert.Equal(90.0, common.PolarAngfromRect(1, 0))
         Assert.Equal(270.0, common.PolarAngfromRect(-1, 0))
         Assert.Equal(0.0, common.PolarAngfromRect(0, 0))
+        ' Due south lies on the y axis.
+        Assert.Equal(180.0, common.PolarAngfromRect(0, -1))
     End Sub
 
     <Fact>
@@ -103,12 +105,15 @@ Public Class GaugeSetupTests
         Assert.Equal(0.0F, g.AlarmLow)
 
         g = New PlainGauge
+        ' Type 1 sets AlarmHigh 120 on a real gauge; the pressure presets lift it above the scale.
         GaugeSetup.SetPressLow(g, "Oil Press", True)
         Assert.Equal(10.0F, g.AlarmLow)
+        Assert.Equal(1000.0F, g.AlarmHigh)
+        g = New PlainGauge With {.AlarmHigh = 120}
         GaugeSetup.SetPressHigh(g, "Boost", False)
         Assert.Equal(5.0F, g.AlarmLow)
         Assert.Equal(80.0F, g.MaxValue)
-        Assert.Equal(0.0F, g.AlarmHigh)
+        Assert.Equal(1000.0F, g.AlarmHigh)
     End Sub
 End Class
 

@@ -1,3 +1,5 @@
+Imports System.Collections.Concurrent
+Imports System.Net.Sockets
 Imports DorveTix
 Imports Xunit
 
@@ -27,6 +29,24 @@ Public Class UdpTests
             Dim d() As Byte = Nothing
             Assert.True(udp.Got(0).TryTake(d, 5000))
             Assert.Equal(New Byte() {1, 2, 3}, d)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ListensAgainOnItsPortAfterShutDown()
+        Dim port As Integer = UdpCatch.FreeUdpPort()
+        Dim listen As New UDPListen With {.PortNum = port}
+        Dim got As New BlockingCollection(Of Byte())
+        AddHandler listen.GotData, Sub() got.Add(listen.DataBytes)
+        Using sender As New UdpClient()
+            For round As Byte = 1 To 3
+                Assert.True(listen.Start())
+                sender.Send({round}, 1, "127.0.0.1", port)
+                Dim d() As Byte = Nothing
+                Assert.True(got.TryTake(d, 5000), "round " & round)
+                Assert.Equal({round}, d)
+                listen.ShutDown()
+            Next
         End Using
     End Sub
 End Class

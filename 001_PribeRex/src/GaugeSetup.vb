@@ -295,6 +295,8 @@ Public Module GaugeSetup
 
         g.gaugetype = 1
         g.labeltext = text
+        ' 1000 is above the scale, so a pressure gauge never raises the high alarm.
+        g.AlarmHigh = 1000
 
         If metric Then
             ' On the pressure gauges the red zone starts at zero, so low readings fall in red.
@@ -339,6 +341,8 @@ Public Module GaugeSetup
 
         g.gaugetype = 1
         g.labeltext = text
+        ' 1000 is above the scale, so a pressure gauge never raises the high alarm.
+        g.AlarmHigh = 1000
 
         If metric Then
             g.minvalue = 0

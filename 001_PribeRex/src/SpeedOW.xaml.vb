@@ -715,6 +715,7 @@ Public Class SpeedoW
         My.Settings.odo_AvgStart = MyODO.AVGstart
         My.Settings.odo_AvgStartDist = MyODO.AVGstartDist
         My.Settings.odo_AvgSpeed = MyODO.AVGspeed
+        My.Settings.Save()
 
     End Sub
 

@@ -169,7 +169,7 @@ Public Class SquareDigital
                         MidLabel.ShowText = "--"
                     End If
                 Case 1048576
-                    If mydata.WaterTemp > -100 Then
+                    If mydata.AirTemp > -100 Then
                         MidLabel.ShowText = Format(mydata.AirTemp, "##0.0")
                     Else
                         MidLabel.ShowText = "--"

@@ -5,6 +5,7 @@ Public Module SetUpComs
     Friend MasterSlave As Integer
     Private writer0183 As StreamWriter
     Friend WithEvents LogTimer As New Timers.Timer
+    Private elapsetime As Integer
     Public Sub SetMasterSlave(ByVal MSL As Integer)
         MasterSlave = MSL
     End Sub
@@ -20,6 +21,7 @@ Public Module SetUpComs
         ' An existing file at logfile is overwritten.
         writer0183 = New StreamWriter(logfile)
         log0183 = True
+        elapsetime = 0
         ' Ticks every second; on the 61st tick LogTimer_Elapsed stops this log and calls
         ' get2000.Stop2000Log.
         LogTimer.Interval = 1000
@@ -31,7 +33,6 @@ Public Module SetUpComs
         End If
     End Sub
     Private Sub LogTimer_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs) Handles LogTimer.Elapsed
-        Static elapsetime As Integer
         elapsetime = elapsetime + 1
         If elapsetime > 60 Then
             elapsetime = 0

@@ -45,26 +45,26 @@ Public Class UDPListen
     ''' </summary>
     Private Sub Listening()
         If Shuttingdown Then Exit Sub
+        Dim FromEndPoint As IPEndPoint = Nothing
         ' ShutDown closes the client, which makes the blocked Receive throw; the empty Catch then
         ' ends the chain of threads.
         Try
             Select Case MyOpenPort
                 Case 1
                     If Shuttingdown = False Then
-                        ' Receive writes the sender's address into the endpoint field.
-                        MyBytes = Client.Receive(RemoteIpEndPoint1)
+                        MyBytes = Client.Receive(FromEndPoint)
                         RaiseEvent GotData()
                         NewInitialize()
                     End If
                 Case 2
                     If Shuttingdown = False Then
-                        MyBytes = Client.Receive(RemoteIpEndPoint2)
+                        MyBytes = Client.Receive(FromEndPoint)
                         RaiseEvent GotData()
                         NewInitialize()
                     End If
                 Case 3
                     If Shuttingdown = False Then
-                        MyBytes = Client.Receive(RemoteIpEndPoint3)
+                        MyBytes = Client.Receive(FromEndPoint)
                         RaiseEvent GotData()
                         NewInitialize()
                     End If
@@ -82,9 +82,9 @@ Public Class UDPListen
     Private Sub NewInitialize()
         Try
 
+            Shuttingdown = False
             ListThread = New Thread(AddressOf Listening)
             ListThread.Start()
-            Shuttingdown = False
         Catch ex As Exception
 
         End Try

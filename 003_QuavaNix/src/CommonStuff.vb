@@ -208,7 +208,7 @@ Public Module CommonStuff
         ElseIf x > 0 And y > 0 Then  ' 1st qtr
             Return Degrees(Math.Atan(x / y))
 
-        ElseIf x > 0 And y < 0 Then  ' 2nd qtr
+        ElseIf x >= 0 And y < 0 Then  ' 2nd qtr
             Return 180 + Degrees(Math.Atan(x / y))
 
         ElseIf x < 0 And y < 0 Then  ' 3rd qtr
