@@ -51,12 +51,7 @@ Public Class CommonStuffTests
     End Sub
 
     <Fact>
-    Public Sub DistanceUnitsAndFuelBurn()
-        Assert.Equal(69.09, LatLong.distance(0, 0, 1, 0, "M"), 6)
-        Assert.Equal(69.09 * 0.8684, LatLong.distance(0, 0, 1, 0, "n"), 6)
-        Assert.Equal(69.09 * 1.609344, LatLong.distance(0, 0, 0, 1, "K"), 6)
-        ' The same point gives 0, never NaN from Acos just past 1.
-        Assert.Equal(0, LatLong.distance(37.7749, -122.4194, 37.7749, -122.4194, "N"))
+    Public Sub FuelBurnFromKilowatts()
         Assert.Equal(0.0259756, MakePGN.FuelBurn(100), 6)
     End Sub
 

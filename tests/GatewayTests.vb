@@ -10,7 +10,6 @@ Public Class GatewayTests
         Try
             get2000.Send2000(QuavaNix.MakePGN.Make128267(New PGNcommon.DepthData With {.SID = 7, .depth = 11.02, .offset = 0.5}))
             Assert.Equal({"128267 3 0 255 8 074E040000F401FF"}, File.ReadAllLines(bus))
-            get2000.Stop2000Log()
         Finally
             Environment.SetEnvironmentVariable("ACOMMS_BUS_FILE", Nothing)
             File.Delete(bus)

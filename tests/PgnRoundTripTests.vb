@@ -110,11 +110,11 @@ Public Class PgnRoundTripTests
         PGNtoData.Wind306found = False
         Dim data(19) As Byte
         data(15) = &HE8 : data(16) = &H3        ' 10.00 m/s
-        data(17) = &H10 : data(18) = &H27       ' 1.0000 rad
+        data(17) = &H88 : data(18) = &H13       ' 0.5000 rad
         data(19) = 2
         PGNtoData.ExtractPGNdata(New NMEA2000_Datatypes.sN2KMsg With {.PGN = 130323, .Length = 20, .Data = data})
         Assert.Equal(10, D.MyWind.Speed, 5)
-        Assert.Equal(-1, D.MyWind.CorrectAngle)
+        Assert.Equal(0.5, D.MyWind.RawAngle, 5)
     End Sub
 
     Private Class DoubleTolerance

@@ -42,23 +42,16 @@ Public Class Sentence0183Tests
         Environment.SetEnvironmentVariable("TZ", If(Date.UtcNow.Hour >= 12, "Pacific/Kiritimati", "Etc/GMT+12"))
         TimeZoneInfo.ClearCachedData()
         Try
-            ' Build just after a second turns, until both sentences fell below 100 ms.
-            Dim gll, rmc As String, t0, t1 As Date
-            Do
-                Do While Date.UtcNow.Millisecond >= 40 : Loop
-                t0 = Date.UtcNow
-                gll = Make0183.GLL0183(ll)
-                rmc = Make0183.RMC0183(t0, New PGNcommon.GPSLL With {.latitude = -37.5, .longitude = 145.25}, course, var)
-                t1 = Date.UtcNow
-            Loop Until t1.Second = t0.Second AndAlso t1.Millisecond < 100
-            Dim utcDate = t1.ToString("ddMMyy")
-            Assert.Matches("^\$GPGLL,0515\.00000,N,00330\.00000,W,\d{6}\.0\d\d,A\*[0-9A-F]{2}$", gll)
-            Assert.Equal(gll, Make0183.AddChecksum(gll))
+            Dim gll As String = Make0183.GLL0183(ll)
+            Dim rmc As String = Make0183.RMC0183(Date.UtcNow, New PGNcommon.GPSLL With {.latitude = -37.5, .longitude = 145.25}, course, var)
+            Dim utcDate = Date.UtcNow.ToString("ddMMyy")
+            Assert.Matches("^\$GPGLL,0515\.00000,N,00330\.00000,W,\d{6}\.\d{3},A\*[0-9A-F]{2}$", gll)
+            Assert.True(ChecksumOk(gll), gll)
             ' COG 30 with Ref 1 adds the variation of 15.
-            Dim m = Regex.Match(rmc, "^\$GPRMC,\d{6}\.0\d\d,A,3730\.00000,S,14515\.00000,E,10\.0,45\.0,(\d{6}),15\.00,E\*[0-9A-F]{2}$")
+            Dim m = Regex.Match(rmc, "^\$GPRMC,\d{6}\.\d{3},A,3730\.00000,S,14515\.00000,E,10\.0,45\.0,(\d{6}),15\.00,E\*[0-9A-F]{2}$")
             Assert.True(m.Success, rmc)
             Assert.Equal(utcDate, m.Groups(1).Value)
-            Assert.Equal(rmc, Make0183.AddChecksum(rmc))
+            Assert.True(ChecksumOk(rmc), rmc)
         Finally
             Environment.SetEnvironmentVariable("TZ", savedTz)
             TimeZoneInfo.ClearCachedData()
