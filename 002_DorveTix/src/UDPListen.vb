@@ -50,19 +50,7 @@ Public Class UDPListen
         ' ends the chain of threads.
         Try
             Select Case MyOpenPort
-                Case 1
-                    If Shuttingdown = False Then
-                        MyBytes = Client.Receive(FromEndPoint)
-                        RaiseEvent GotData()
-                        NewInitialize()
-                    End If
-                Case 2
-                    If Shuttingdown = False Then
-                        MyBytes = Client.Receive(FromEndPoint)
-                        RaiseEvent GotData()
-                        NewInitialize()
-                    End If
-                Case 3
+                Case 1, 2, 3
                     If Shuttingdown = False Then
                         MyBytes = Client.Receive(FromEndPoint)
                         RaiseEvent GotData()
