@@ -41,7 +41,7 @@ Public Class CommonStuffTests
         Assert.Equal(135, CommonStuff.PolarAngfromRect(1, -1), 9)
         Assert.Equal(225, CommonStuff.PolarAngfromRect(-1, -1), 9)
         Assert.Equal(315, CommonStuff.PolarAngfromRect(-1, 1), 9)
-        Assert.Equal({90.0, 270, 0, 180}, {CommonStuff.PolarAngfromRect(2, 0), CommonStuff.PolarAngfromRect(-2, 0), CommonStuff.PolarAngfromRect(0, 0), CommonStuff.PolarAngfromRect(0, -2)})
+        Assert.Equal({90.0, 270, 0, 180, 0}, {CommonStuff.PolarAngfromRect(2, 0), CommonStuff.PolarAngfromRect(-2, 0), CommonStuff.PolarAngfromRect(0, 0), CommonStuff.PolarAngfromRect(0, -2), CommonStuff.PolarAngfromRect(0, 2)})
         ' polartorect and PolarAngfromRect are inverse bearings.
         Dim x, y As Double
         CommonStuff.polartorect(5, 200, x, y)

@@ -32,8 +32,9 @@ Public Class CommonMathTests
         Assert.Equal(90.0, common.PolarAngfromRect(1, 0))
         Assert.Equal(270.0, common.PolarAngfromRect(-1, 0))
         Assert.Equal(0.0, common.PolarAngfromRect(0, 0))
-        ' Due south lies on the y axis.
+        ' Due south and due north lie on the y axis.
         Assert.Equal(180.0, common.PolarAngfromRect(0, -1))
+        Assert.Equal(0.0, common.PolarAngfromRect(0, 1))
     End Sub
 
     <Fact>

@@ -215,7 +215,7 @@ Public Module common
             End If
         Else
             Dim ratio As Double = x / y
-            If x > 0 And y > 0 Then
+            If x >= 0 And y > 0 Then
                 temp = Degrees(Math.Atan(ratio))  ' 0 - 90
             ElseIf x >= 0 And y < 0 Then
                 temp = 180 + Degrees(Math.Atan(ratio))  ' 90 - 180

@@ -174,6 +174,9 @@ Public Module CommonStuff
         Dim myg As Graphics = Graphics.FromImage(bm)
 
         tSize = myg.MeasureString(text, tFont)
+        myg.Dispose()
+        tFont.Dispose()
+        bm.Dispose()
 
         Dim width As Integer = tSize.Width * 0.74
         Dim height As Integer = tSize.Height * 0.72
@@ -205,7 +208,7 @@ Public Module CommonStuff
             End If
 
 
-        ElseIf x > 0 And y > 0 Then  ' 1st qtr
+        ElseIf x >= 0 And y > 0 Then  ' 1st qtr
             Return Degrees(Math.Atan(x / y))
 
         ElseIf x >= 0 And y < 0 Then  ' 2nd qtr
