@@ -301,7 +301,7 @@ Module API_Decode_Datatypes
 
     <StructLayout(LayoutKind.Sequential)>
     Public Structure sDecodeTotalTime
-        Public Tag() As sDecodeTag
+        Public Tag As sDecodeTag
         Public Valid As UInteger
         Public Time As UInteger
     End Structure

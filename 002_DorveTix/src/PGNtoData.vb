@@ -273,8 +273,8 @@ Public Module PGNtoData
         Data2000.MyDate.Source = PGN.Data(1)
 
         Try
-            If PGN.Data(2) < 255 Then
-                TS = (System.BitConverter.ToUInt16(PGN.Data, 2) * 86400) + System.BitConverter.ToUInt32(PGN.Data, 4) * 0.0001
+            If System.BitConverter.ToUInt16(PGN.Data, 2) < 65535 Then
+                TS = (System.BitConverter.ToUInt16(PGN.Data, 2) * 86400.0) + System.BitConverter.ToUInt32(PGN.Data, 4) * 0.0001
                 Data2000.MyDate.timestamp = ConvertUnixTime(TS)
             Else
 
@@ -602,7 +602,7 @@ Public Module PGNtoData
         tempdbl = tempvar
         Dim test As Double = Degrees(tempdbl) 'assumes radians are being passed in 'desired degrees
         tempvar = tempdbl
-        If Math.Abs(test) < 200 Then Data2000.MyHeading.Variation = tempvar
+        If System.BitConverter.ToInt16(PGN.Data, 5) <> &H7FFF And Math.Abs(test) < 200 Then Data2000.MyHeading.Variation = tempvar
         Data2000.MyHeading.ref = BitValue(1, PGN.Data(7)) + BitValue(2, PGN.Data(7)) * 2
 
         Data2000.MyHeading.Timestamp = DateTime.UtcNow

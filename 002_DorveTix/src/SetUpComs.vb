@@ -6,15 +6,18 @@ Public Module SetUpComs
     Private writer0183 As StreamWriter
     Friend WithEvents LogTimer As New Timers.Timer
     Private elapsetime As Integer
+    Private logLock As New Object
     Public Sub SetMasterSlave(ByVal MSL As Integer)
         MasterSlave = MSL
     End Sub
     Public Sub Stop0183Log()
-        If log0183 Then
-            ' writer0183 exists only after Start0183Log, so Close is guarded by log0183.
-            writer0183.Close()
-        End If
-        log0183 = False
+        SyncLock logLock
+            If log0183 Then
+                ' writer0183 exists only after Start0183Log, so Close is guarded by log0183.
+                writer0183.Close()
+            End If
+            log0183 = False
+        End SyncLock
         LogTimer.Enabled = False
     End Sub
     Public Sub Start0183Log(ByVal logfile As String)
@@ -28,9 +31,11 @@ Public Module SetUpComs
         LogTimer.Enabled = True
     End Sub
     Public Sub Write0183Log(ByVal n As String)
-        If log0183 Then
-            writer0183.WriteLine(n)
-        End If
+        SyncLock logLock
+            If log0183 Then
+                writer0183.WriteLine(n)
+            End If
+        End SyncLock
     End Sub
     Private Sub LogTimer_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs) Handles LogTimer.Elapsed
         elapsetime = elapsetime + 1
