@@ -104,6 +104,9 @@ Public Class GaugeSetupTests
         GaugeSetup.SetTempLow(g, "Coolant", False)
         Assert.Equal(240.0F, g.AlarmHigh)
         Assert.Equal(0.0F, g.AlarmLow)
+        ' The metric coolant alarm lies in the red band, inside the 130 scale.
+        GaugeSetup.SetTempLow(g, "Coolant", True)
+        Assert.Equal(115.0F, g.AlarmHigh)
 
         g = New PlainGauge
         ' Type 1 sets AlarmHigh 120 on a real gauge; the pressure presets lift it above the scale.

@@ -140,7 +140,7 @@ Partial Class CompassPanel
             End If
             If XTEDirL <> "" Then
                 If XTEL < 1 Then
-                    XTEnum.ShowText = Format(XTEL, ".000") & XTEDirL
+                    XTEnum.ShowText = Format(XTEL, "0.000") & XTEDirL
                 Else
                     XTEnum.ShowText = Format(XTEL, "0.0") & XTEDirL
                 End If

@@ -38,6 +38,7 @@ Public Class CurrentH
         Set(ByVal value As Single)
             myHDG = value
             Me.CDial.HDGtop = myHDG
+            Me.PointAngle.Angle = myCTS - myHDG
             ShowCurrent()
         End Set
 
@@ -79,8 +80,8 @@ Public Class CurrentH
         End Get
         Set(ByVal value As Single)
             myCTS = value
-            ' The pointer is drawn relative to the heading at the top of the dial. It is
-            ' recomputed only here, so a later BoatHeading change does not move it.
+            ' The pointer is drawn relative to the heading at the top of the dial, so BoatHeading
+            ' recomputes it too.
             Me.PointAngle.Angle = myCTS - myHDG
 
             Me.ShowCurrent()

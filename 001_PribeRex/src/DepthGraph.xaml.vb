@@ -142,7 +142,7 @@ Partial Public Class DepthGraph
             ' The first valid reading fills every slot, so the graph appears at once as a flat
             ' line instead of waiting for 20 readings.
             If depthCount = 0 Then
-                For i = 1 To 20
+                For i = 0 To 20
                     depths(i) = DepthL
 
                 Next

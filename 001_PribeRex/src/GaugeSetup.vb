@@ -265,7 +265,7 @@ Public Module GaugeSetup
             ' A span of 90 over 6 divisions gives 15 per division.
             g.majordivs = 6
             g.ticsperdiv = 3
-            g.AlarmHigh = 250
+            g.AlarmHigh = 115
             g.needlevalue = 40
         Else
             g.minvalue = 100

@@ -39,8 +39,10 @@ Partial Public Class LongButton : Inherits UserControl
                 mycolor.A = 140
                 Highlite.Color = mycolor
             Else
-                ' Gcolor was never altered in night mode, so its original alpha comes back here.
+                ' Gcolor and hColor were never altered in night mode, so their original alpha comes
+                ' back here.
                 GlowCol.Color = Gcolor
+                Highlite.Color = hColor
             End If
         End Set
     End Property

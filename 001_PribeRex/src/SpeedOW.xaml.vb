@@ -500,8 +500,9 @@ Public Class SpeedoW
         MyODO.MaxSpeedHit = speedL
         MaxShow.ShowText = Format(MyODO.MaxSpeedHit, "0.0")
         LastSpeed = 0
-        ' Rescales to the current speed so the dial can shrink again after a reset.
-        AutoRescale(speedL)
+        ' With auto-scaling on, rescales to the current speed so the dial can shrink again after a
+        ' reset.
+        If AutoScaleL Then AutoRescale(speedL)
 
     End Sub
 

@@ -48,8 +48,8 @@ Public Class SpinButtonL
     Property NumValue() As Double
         Get
             ' Val reads only the leading number in the text. Text that does not start with a
-            ' number gives 0.
-            Return Val(NumB.ShowText)
+            ' number gives 0. Format wrote the culture's decimal separator, which Val reads as a point.
+            Return Val(NumB.ShowText.Replace(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, "."))
         End Get
         Set(ByVal value As Double)
             ' Max is checked before Min, so if Min is above Max then Min wins. With Max 10, Min 20
@@ -137,11 +137,11 @@ Public Class SpinButtonL
     Private Sub SpinButtonL_LostFocus(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.LostFocus
         ' Losing focus re-parses the typed text, clamps it and reformats it. Typing 150 with
         ' MaxValue 100 shows 100.
-        NumValue = Val(NumB.ShowText)
+        NumValue = NumValue
     End Sub
 
     Private Sub NumB_LostFocus(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles NumB.LostFocus
-        NumValue = Val(NumB.ShowText)
+        NumValue = NumValue
     End Sub
 
     Private Sub SpinButtonL_SizeChanged(ByVal sender As Object, ByVal e As System.Windows.SizeChangedEventArgs) Handles Me.SizeChanged

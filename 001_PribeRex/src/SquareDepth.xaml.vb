@@ -123,7 +123,7 @@ Public Class SquareDepth
             ' that depth instead of rising from zero, and the count reaches 21 below, so it is
             ' drawn at once.
             If depthCount = 0 Then
-                For i = 1 To 20
+                For i = 0 To 20
                     depths(i) = DepthL
                 Next
                 depthCount = 20
@@ -180,7 +180,7 @@ Public Class SquareDepth
             Dgraph.Opacity = 1
         End If
         If depthCount > 19 Then
-            Dgraph.Opacity = 1
+            If DepthL <= DepthMaxL * 2 Then Dgraph.Opacity = 1
             ' 930 / 20 = 46.5, so the 21 points span the full width with the newest at the right
             ' edge.
             margin = 46.5

@@ -369,8 +369,13 @@ Partial Public Class TachW
             Try
                 If isMetric Then
                     Return SCommonStuff.KMHperMS(speedL) / LPHL
+                ElseIf MySpeedUnits = "M/S" Then
+                    Return SCommonStuff.KMHperMS(speedL) / (LPHL * GallonsPerLiter)
+                ElseIf MySpeedUnits = "Knots" Then
+                    Return SCommonStuff.KnotsFromMS(speedL) / (LPHL * GallonsPerLiter)
                 Else
-                    Return speedL / (LPHL * GallonsPerLiter)
+                    ' 2.237 miles per hour per metre per second.
+                    Return speedL * 2.237 / (LPHL * GallonsPerLiter)
                 End If
             Catch ex As Exception
                 Return 0.0

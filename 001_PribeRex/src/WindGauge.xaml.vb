@@ -445,16 +445,16 @@ Public Class WindGauge
             Data = Me.mydata
         End Get
         Set(ByVal value As common.Idata)
-            ' Assigning Nothing throws at the first member read. BoatSpeed is set before AWA
-            ' because the AWA setter redraws straight away.
+            ' Assigning Nothing throws at the first member read. AWA is set last because the AWA
+            ' setter redraws straight away.
             mydata = value
 
             BoatSpeed = mydata.STW
-            AWA = mydata.AWA
             AWS = mydata.AWS
             TWS = mydata.TWS
             TWA = mydata.TWA
             VMG = mydata.VMG
+            AWA = mydata.AWA
         End Set
     End Property
     Private mydata As common.Idata = Nothing

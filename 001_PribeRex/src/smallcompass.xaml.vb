@@ -19,7 +19,8 @@ Public Class SmallCompass
             CTSL = value
             ' A negative value means no course set. It dims both arrows and hides the line.
             If CTSL >= 0 Then
-                PlaceCTSNormal()
+                ' The Heading setter sets the arrows and places the line on the copy near the heading.
+                Heading = myheading
             Else
                 LeftArrow.Opacity = 0.1
                 RightArrow.Opacity = 0.1
@@ -136,14 +137,14 @@ Public Class SmallCompass
             ' from the left edge.
             t.Left = -DegreeLoc(myheading)
             Cdial.Margin = t
-            ' Positive delta means the heading is clockwise of the course, so turn left. Near
-            ' north the sign flips: for CTS 10 and heading 350, delta 340 becomes -340, which
-            ' means turn right.
+            ' Positive delta means the heading is clockwise of the course, so turn left. Across
+            ' north the short way round is taken: for CTS 50 and heading 350, delta 300 becomes
+            ' -60, which means turn right.
             Dim delta As Single = myheading - CTSL
-            If CTSL < 30 And myheading > 330 Then
-                delta = -delta
-            ElseIf CTSL > 330 And myheading < 30 Then
-                delta = -delta
+            If delta > 180 Then
+                delta = delta - 360
+            ElseIf delta < -180 Then
+                delta = delta + 360
             End If
             If CTSL >= 0 Then
                 ' A dead band of ±2 degrees shows no arrow.

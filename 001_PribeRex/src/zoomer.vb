@@ -32,6 +32,10 @@ Module zoomer
         mypoint.X = 0
         mypoint.Y = 0
         SizeForm.WindowStyle = WindowStyle.None
+        ' Transparency, which StartZoom also needs, can only be set before the window is first shown.
+        If SizeForm.AllowsTransparency = False Then
+            SizeForm.AllowsTransparency = True
+        End If
         SizeForm.Show()
         SizeForm.Opacity = 0.5
         SizeForm.Left = mypoint.X
@@ -82,6 +86,9 @@ Module zoomer
         ' From here the point is a size measured from the window's top-left corner.
         mypoint.X -= obz.left
         mypoint.Y -= obz.top
+        ' A cursor left of or above that corner gives a zero side, as a window size can't be negative.
+        If mypoint.X < 0 Then mypoint.X = 0
+        If mypoint.Y < 0 Then mypoint.Y = 0
 
         ' Aspect is height over width; it stays 1 when the width would be 0, which avoids dividing
         ' by zero.
