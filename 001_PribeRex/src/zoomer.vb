@@ -32,10 +32,6 @@ Module zoomer
         mypoint.X = 0
         mypoint.Y = 0
         SizeForm.WindowStyle = WindowStyle.None
-        ' Transparency, which StartZoom also needs, can only be set before the window is first shown.
-        If SizeForm.AllowsTransparency = False Then
-            SizeForm.AllowsTransparency = True
-        End If
         SizeForm.Show()
         SizeForm.Opacity = 0.5
         SizeForm.Left = mypoint.X
