@@ -29,8 +29,6 @@ Partial Public Class CompassDial
         ' These are Single but are passed ByRef to Double parameters. VB copies the value back
         ' with narrowing.
         Dim x2 As Single
-        Dim x1 As Single
-        Dim y1 As Single
         Dim y2 As Single
         Dim y3 As Single
         Dim x3 As Single

@@ -204,13 +204,9 @@ Partial Public Class DepthGraph
     ''' </summary>
     Private Sub ShowDepth()
 
-        Static lastDepth As Single = 0.0F
-
         Dim dx As Single = 0.0F
 
         If Me.Height < 10 Then Return
-
-        lastDepth = DepthL  'for use in calculation vertical scale factor
 
         Dim Y As Single
         Dim x As Single
@@ -218,7 +214,6 @@ Partial Public Class DepthGraph
         Dim zeroY As Integer = 0        'bottom of graph
         Dim botX As Integer = 630       'bottom of graph
         Dim topx As Integer = 930       'right side of graph
-        Dim maxY As Single   'max Y value of graph, depth of bottom
         Dim pointArray(22) As Point     'graph point array
         If depthCount > 19 Then         'wait for the first 20 values
 

@@ -460,7 +460,6 @@ Public Class SmallGauge
         Dim pt As System.Windows.Point
 
         Dim Largeline As New System.Windows.Shapes.Line
-        Dim borderwidth As Single = CSng(Size * 0.008)
         BigPolyLine = New Polyline()
         Dim mainRadius As Single = CSng(Size * 0.45)
         ' Children are already cleared, so a scale ending at 0 leaves an empty face.
@@ -550,7 +549,6 @@ Public Class SmallGauge
             DialFace.Children.Add(BigPolyLine)
         End If
 
-        borderwidth = borderwidth * 1.5
         Dim ThisAngle As Single
         ' Degrees per major division. For example, 240/4 = 60. With TicsPerDiv 3, minor ticks fall
         ' at 20 and 40 degrees into each division.

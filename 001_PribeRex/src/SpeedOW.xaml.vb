@@ -537,13 +537,11 @@ Public Class SpeedoW
         Dim radiusC As Single = Size * 0.5 'get center of PhotoFace control
         Dim bigtic As Integer
         Dim smalltic As Integer
-        Dim shortener As Single = Size * 0.04
         If radiusC < 20 Then Return
 
         DialFace.Children.Clear()
         Dim lineG As New Line
         Dim tlength As Single
-        Dim devisions As Single
         Dim tickangle As Single
 
         'Do each major division(numbered on dial)
@@ -553,7 +551,6 @@ Public Class SpeedoW
         ' Returns after the clear, so Max = 0 leaves an empty face.
         If Max = 0 Then Return
 
-        devisions = ArcDegrees / (Max - Min)
         Try
             Dim divlength As Single
             ' get smallest tics within each major gradation

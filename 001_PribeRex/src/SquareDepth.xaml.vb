@@ -159,7 +159,6 @@ Public Class SquareDepth
         End Set
     End Property
     Private Sub ShowDepth()
-        Static lastdepth As Single = 0.0
         Dim margin As Single = 0.0
         Dim y, gw, xoffset, xscale As Integer
         Dim gp(22) As System.Windows.Point
@@ -168,7 +167,6 @@ Public Class SquareDepth
         If Me.Height < 10 Then
             Exit Sub
         End If
-        lastdepth = DepthL
         xoffset = 0
         ' These match the 930 by 820 Canvas in the XAML, which the Viewbox stretches, so the
         ' points are in canvas units. Change both together.

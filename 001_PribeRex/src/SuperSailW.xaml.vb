@@ -235,13 +235,6 @@ Partial Public Class SuperSailW
 
         End If
         Zoomchange = False
-        Dim radius, penwidth As Single
-        radius = 500
-        penwidth = 350
-        Dim dx, dy As System.Double
-
-
-        dx = AWAL
 
         common.CalcTrueWind(AWSL, AWAL, speedL, TrueWindspeed, TrueDirection, TrueSpeed)
         Twind.TargetAngle = TrueDirection
@@ -282,14 +275,11 @@ Partial Public Class SuperSailW
     Private Sub CreateDial()
 
         DialFace.Children.Clear()
-        Dim lineradius, penwidth As Single
+        Dim penwidth As Single
         penwidth = 350
-        Dim numberpos, nummarkpos, ax, ay As Single
+        Dim numberpos, ay As Single
 
-        Dim center, scalecenter As New System.Drawing.Point
-        Dim numbermarkers, numtextmarker As Integer
-        nummarkpos = 1      'number to number interval
-        lineradius = 500
+        Dim scalecenter As New System.Drawing.Point
         numberpos = 30     'degreees between lines
         ay = 10        'degrees between minor divisions
 
@@ -308,7 +298,6 @@ Partial Public Class SuperSailW
             tp2 = 500 - (z * midpoint)
 
             tp1 = (2 * z * midpoint)
-            lineradius = tp2
 
             hexBorderGrid = New Ellipse
             margin.Top = tp2
@@ -323,7 +312,6 @@ Partial Public Class SuperSailW
         Next
 
         Dim ScaleLine As New Line
-        Dim minorText As TextBlock
 
         For q = 0 To 12
             'Draw lines
@@ -414,7 +402,6 @@ Partial Public Class SuperSailW
         PolarFace.Children.Clear()
         MyPolar.APWindSpeed = Windspeed
 
-        Dim DestX, DestY As Single
         Dim PX, PY As Single
         Dim tp1 As PointCollection
         Dim tp2 As PointCollection
@@ -606,7 +593,6 @@ Partial Public Class SuperSailW
         Dim files As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
         files = My.Computer.FileSystem.GetFiles("C:\Zenredor Polars", FileIO.SearchOption.SearchTopLevelOnly, New String() {"*.plr"})
         Dim filename As String
-        Dim Mystring As String
         Dim myhandler As RoutedEventHandler
 
         Grid2.ContextMenu.Items.Clear()

@@ -37,7 +37,6 @@ Public Class WindGauge
     ''opacity of elements defined by alpha values in the brushes
     Private Sub CreateDial(ByVal Size As Single)
         Dim FatRed As Polyline
-        Dim PrincX As Single
         Dim PrincY As Single
         Dim TxtPos As Point
         Dim LblPos As System.Drawing.Point
@@ -53,7 +52,6 @@ Public Class WindGauge
         Dim minorInc As Single
         Dim MajorLen As Single
         Dim DriftIncr As Single
-        Dim Degree As Single
         Dim FatLine As Line
         Dim thisAngle As Single
         Dim arcWidth As Single
@@ -62,7 +60,6 @@ Public Class WindGauge
         ' Builds the dial face for a square of side Size. PrincY (half of Size) is the centre
         ' offset for both X and Y. With Size 920, Radius is 368 and the coloured arcs sit at
         ' 294.4.
-        PrincX = Size * 0.04
         PrincY = Size * 0.5
         penwidth = Size * 0.015
 
@@ -80,7 +77,6 @@ Public Class WindGauge
         MinorIndex = 0
 
         Dim thisOne As Ellipse
-        Dim PolyArc As Polyline
         Dim thisMargin As New Thickness
 
         ' Red arc from 300 to 360 degrees as 11 points, 6 degrees apart (MinorIndex 0 to 10).
@@ -125,7 +121,6 @@ Public Class WindGauge
 
         'Major scale marks
         MinorStep = 0
-        Degree = 1
         FatLine = New Line
         MajorLen = 30
         minorInc = 10
@@ -177,7 +172,6 @@ Public Class WindGauge
         ' The accent outline rings are drawn only in day mode.
         If Not isNight Then
             'outline
-            PolyArc = New Polyline
             thisOne = New Ellipse
             thisOne = New Ellipse
             ' Centres the inner ring: (920 - 570.4) / 2 = 174.8 on a 920 dial.
@@ -213,18 +207,13 @@ Public Class WindGauge
         Dim AWACalc As Double
         Dim TWS As Single
         Dim TWSCalc As Single
-        Dim TWACalc As Double
         Dim PointerAngle As Single
-        Dim PrincX As Single
-        Dim PrincY As Single
         Dim Size As Single
 
 
         ' 920 matches the 920-wide borders in the XAML layout, which the Viewbox then scales down
         ' to 46.
         Size = 46 * 20
-        PrincX = Size * 0.5
-        PrincY = 0.43 * Size
 
         If DialChange Then
             CreateDial(Size)
@@ -243,7 +232,6 @@ Public Class WindGauge
         End If
 
         CalcTrueWind(AWSL, AWACalc, STWL, TWS, TWAL, TWSCalc)
-        TWACalc = TWAL
         Twind.TargetAngle = TWAL
 
         ' The pointer is updated before the speed check, so it still moves when the speed readouts
