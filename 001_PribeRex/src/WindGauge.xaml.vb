@@ -73,7 +73,6 @@ Public Class WindGauge
 
         FatRed = New Polyline
         TxtPos = New Point
-        FatRed = New Polyline
         MinorIndex = 0
 
         Dim thisOne As Ellipse
@@ -172,7 +171,6 @@ Public Class WindGauge
         ' The accent outline rings are drawn only in day mode.
         If Not isNight Then
             'outline
-            thisOne = New Ellipse
             thisOne = New Ellipse
             ' Centres the inner ring: (920 - 570.4) / 2 = 174.8 on a 920 dial.
             thisMargin.Top = ((Size) - ((Size) * 0.62)) * 0.5
