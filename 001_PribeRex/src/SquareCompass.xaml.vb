@@ -61,9 +61,7 @@ Public Class SquareCompass
             BotLabel.NightMode = isNight
         End Set
         Get
-            Dim temp As Boolean
-            temp = isNight
-            Return temp
+            Return isNight
         End Get
     End Property
 
@@ -87,9 +85,7 @@ Public Class SquareCompass
             End If
         End Set
         Get
-            Dim tmp As String
-            tmp = XTEDirL
-            Return tmp
+            Return XTEDirL
         End Get
     End Property
 
@@ -106,17 +102,13 @@ Public Class SquareCompass
         End Set
 
         Get
-            Dim temp As Single
-            temp = COGL
-            Return temp
+            Return COGL
         End Get
     End Property
 
     Property CTS() As Single
         Get
-            Dim temp As Single
-            temp = CTSL
-            Return temp
+            Return CTSL
         End Get
         Set(ByVal value As Single)
             CTSL = value
@@ -132,9 +124,7 @@ Public Class SquareCompass
 
     Property SOG() As Single
         Get
-            Dim temp As Single
-            temp = SOGL
-            Return temp
+            Return SOGL
         End Get
         Set(ByVal value As Single)
             'took out gliding on purpose, otherwise, it won't register at all
@@ -155,9 +145,7 @@ Public Class SquareCompass
     End Property
     Property XTE() As Single 'no time for gliding, assume only numbers
         Get
-            Dim temp As Single
-            temp = XTEL
-            Return temp
+            Return XTEL
         End Get
         Set(ByVal value As Single)
             XTEL = value

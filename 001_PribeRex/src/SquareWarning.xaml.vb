@@ -164,10 +164,7 @@ Partial Public Class SquareWarning
 
         End Set
         Get
-            Dim result As Boolean
-
-            result = isnight
-            Return result
+            Return isnight
         End Get
     End Property
 End Class

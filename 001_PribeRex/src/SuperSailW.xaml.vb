@@ -50,9 +50,7 @@ Partial Public Class SuperSailW
     End Property
     Function LoadPolar(ByVal filename As String) As String
         If My.Computer.FileSystem.DirectoryExists("C:\Zenredor Polars") Then
-            Dim Result As String
-            Result = MyPolar.getPolar(filename)
-            LoadPolar = Result
+            LoadPolar = MyPolar.getPolar(filename)
         Else
             LoadPolar = "No Polars on file, function disabled."
         End If

@@ -205,7 +205,6 @@ Public Class WindGauge
         Dim AWACalc As Double
         Dim TWS As Single
         Dim TWSCalc As Single
-        Dim PointerAngle As Single
         Dim Size As Single
 
 
@@ -234,8 +233,7 @@ Public Class WindGauge
 
         ' The pointer is updated before the speed check, so it still moves when the speed readouts
         ' are blanked.
-        PointerAngle = AWAL
-        Pointer1.PointAngle = PointerAngle
+        Pointer1.PointAngle = AWAL
         ' An AWS above 200 is treated as invalid and blanks all readouts.
         If AWSL > 200 Then
             UR.ShowText = "--"

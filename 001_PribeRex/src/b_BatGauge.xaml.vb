@@ -26,9 +26,7 @@ Partial Public Class BatGauge
     'define public proporties
     Public Property Label() As String
         Get
-            Dim tmpstr As String
-            tmpstr = myLabel
-            Return tmpstr
+            Return myLabel
         End Get
         Set(ByVal value As String)
             myLabel = value
@@ -37,9 +35,7 @@ Partial Public Class BatGauge
     End Property
     Public Property Voltage() As Single
         Get
-            Dim tmpVolt As Single
-            tmpVolt = myVoltage
-            Return (tmpVolt)
+            Return myVoltage
         End Get
         Set(ByVal Value As Single)
             myVoltage = Value
@@ -48,9 +44,7 @@ Partial Public Class BatGauge
     End Property
     Public Property NightMode() As Boolean
         Get
-            Dim tmpNight As Boolean
-            tmpNight = isNight
-            Return tmpNight
+            Return isNight
         End Get
         Set(ByVal Value As Boolean)
             ' The four child panels are only updated when the mode actually changes.
@@ -65,9 +59,7 @@ Partial Public Class BatGauge
     End Property
     Public Property Current() As Single
         Get
-            Dim tmpC As Single
-            tmpC = myCurrent
-            Return (tmpC)
+            Return myCurrent
         End Get
         Set(ByVal Value As Single)
             myCurrent = Value
@@ -82,9 +74,7 @@ Partial Public Class BatGauge
     End Property
     Public Property Metric() As Boolean
         Get
-            Dim tmpMetric As Boolean
-            tmpMetric = isMetric
-            Return (tmpMetric)
+            Return isMetric
         End Get
         Set(ByVal Value As Boolean)
             ' Only the next TempC assignment uses this, so the shown temperature keeps its old
@@ -94,9 +84,7 @@ Partial Public Class BatGauge
     End Property
     Public Property TempC() As Single
         Get
-            Dim tmpTemp As Single
-            tmpTemp = myTemp
-            Return (tmpTemp)
+            Return myTemp
         End Get
         Set(ByVal Value As Single)
             myTemp = Value

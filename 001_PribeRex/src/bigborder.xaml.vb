@@ -83,9 +83,7 @@ Partial Public Class c
 
                 Select Case bstyle
                     Case 0
-                        Dim brush As New SolidColorBrush()
-                        brush = myBorderBack
-                        Me.Rectangle1.Fill = brush
+                        Me.Rectangle1.Fill = myBorderBack
                     Case 1
                         Dim imageSource As New BitmapImage(New Uri("pack://application:,,,/PribeRex;component/Resources/TilingPerfs.PNG"))
 
@@ -150,11 +148,8 @@ Partial Public Class c
 
                         Me.Rectangle1.Fill = myBrush
                     Case 5
-                        Dim brush As New SolidColorBrush()
-                        brush = myBorderBack
-
                         Me.Opacity = 0.15
-                        Me.Rectangle1.Fill = brush
+                        Me.Rectangle1.Fill = myBorderBack
 
 
                 End Select
