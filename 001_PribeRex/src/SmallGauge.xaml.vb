@@ -407,7 +407,7 @@ Public Class SmallGauge
             If isNight = value Then Exit Property
 
             isNight = value
-            If CBool(isNight) Then
+            If isNight Then
                 Border1.BorderBrush.Opacity = 0.5
                 Border2.BorderBrush.Opacity = 0.5
                 Border2.BorderBrush.Opacity = 0.5
@@ -472,7 +472,7 @@ Public Class SmallGauge
         ' Degrees per unit. For example, Voltage 8 to 16 over 240 gives 30. Its red band 14.5 to
         ' 16 then spans 1.5*30 = 45 degrees, starting at 6.5/8*240 - 120 = 75.
         Dim AngleScale As Single = ArcDegrees / (Max - Min)
-        Dim RedConvert As Single = CSng((RedMax - RedMin) * AngleScale)
+        Dim RedConvert As Single = (RedMax - RedMin) * AngleScale
         Dim RedStart As Single = CSng((RedMin - Min) / (Max - Min) * ArcDegrees - ArcDegrees * 0.5)
         Dim x As Single
         Dim y As Single
@@ -504,7 +504,7 @@ Public Class SmallGauge
             DialFace.Children.Add(BigPolyLine)
         End If
 
-        Dim GreenConvert As Single = CSng((GreenMax - GreenMin) * AngleScale)
+        Dim GreenConvert As Single = (GreenMax - GreenMin) * AngleScale
         Dim GreenStart As Single = CSng((GreenMin - Min) / (Max - Min) * ArcDegrees - ArcDegrees * 0.5)
         If GreenConvert <> 0.0F Then
             BigPolyLine = New Polyline()
@@ -526,7 +526,7 @@ Public Class SmallGauge
             DialFace.Children.Add(BigPolyLine)
         End If
 
-        Dim BlueConvert As Single = CSng((BlueMax - BlueMin) * AngleScale)
+        Dim BlueConvert As Single = (BlueMax - BlueMin) * AngleScale
         Dim BlueStart As Single = CSng((BlueMin - Min) / (Max - Min) * ArcDegrees - ArcDegrees * 0.5)
 
         If BlueConvert <> 0.0F Then

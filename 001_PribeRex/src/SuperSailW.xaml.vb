@@ -434,7 +434,7 @@ Partial Public Class SuperSailW
                 ' centre, matching the ring spacing of CreateDial.
                 radialspeed = MyPolar.TargetSpeed * Scalemaster / maxSpeed
 
-                common.PolarToRect(CDbl(radialspeed), CDbl(RadialwindDir), PX, PY)
+                common.PolarToRect(radialspeed, RadialwindDir, PX, PY)
 
                 ' Zero targets are skipped, so the line joins the neighbouring points. Both
                 ' collections grow together and therefore always have equal counts.
@@ -454,7 +454,7 @@ Partial Public Class SuperSailW
             Do
                 MyPolar.AWDirection = RadialwindDir
                 radialspeed = MyPolar.TargetSpeed * Scalemaster / maxSpeed
-                common.PolarToRect(CDbl(radialspeed), CDbl(RadialwindDir), PX, PY)
+                common.PolarToRect(radialspeed, RadialwindDir, PX, PY)
                 If radialspeed > 0 Then
                     bp1.X = PX + scalecenter
                     bp1.Y = scalecenter - PY
@@ -471,7 +471,7 @@ Partial Public Class SuperSailW
                 MyPolar.AWDirection = RadialwindDir
                 radialspeed = MyPolar.TargetSpeed * Scalemaster / maxSpeed
 
-                common.PolarToRect(CDbl(radialspeed), CDbl(RadialwindDir), PX, PY)
+                common.PolarToRect(radialspeed, RadialwindDir, PX, PY)
                 If radialspeed > 0 Then
                     bp1.X = PX + scalecenter
                     bp1.Y = scalecenter - PY

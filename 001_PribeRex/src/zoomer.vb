@@ -97,10 +97,10 @@ Module zoomer
         If Target_aspect > 0 Then
             If myaspect < Target_aspect Then
                 newsize.Width = mypoint.X
-                newsize.Height = CInt(CSng(mypoint.X * Target_aspect))
+                newsize.Height = CInt(mypoint.X * Target_aspect)
             Else
                 newsize.Height = mypoint.Y
-                newsize.Width = CInt(CSng(mypoint.Y / Target_aspect))
+                newsize.Width = CInt(mypoint.Y / Target_aspect)
             End If
         End If
 
