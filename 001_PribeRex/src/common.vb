@@ -248,17 +248,17 @@ Public Module common
     ''' </summary>
     Public Function FluidName(ByVal type As Integer) As String
         Select Case type
-            Case 0
+            Case Tanktype.FlFuel
                 Return "Fuel"
-            Case 1
+            Case Tanktype.FlWater
                 Return "Fresh Water"
-            Case 2
+            Case Tanktype.FlGrayWater
                 Return "Waste Water"
-            Case 3
+            Case Tanktype.FlFishWell
                 Return "Live Well"
-            Case 4
+            Case Tanktype.FlOil
                 Return "Oil"
-            Case 5
+            Case Tanktype.FlSewage
                 Return "Holding"
             Case Else
                 Return "NA"
