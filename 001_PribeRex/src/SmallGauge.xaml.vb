@@ -34,7 +34,7 @@ Public Class SmallGauge
     Dim TicsPerDivL As Integer = 2
     Dim UseTextLabelsL As Boolean = False
 
-    Dim MyDataType As Integer = 33554432
+    Dim MyDataType As Integer = IS_Gauge
 
 
 

@@ -27,7 +27,7 @@ Public Class SpeedoW
     Private speedUnitsL As String = ""
     Private SpeedMultL As Single = 1
     Private distmultL As Single = 1
-    Private myDataType As Integer = 4
+    Private myDataType As Integer = IS_Speed
     Private MeSlave As Boolean = False
     Private TripDistL As Double = -1
     Private OdoDistL As Double = -1

@@ -18,7 +18,7 @@ Public Class SquareCompass
     ''' <summary>
     ''' DataType is only stored and returned here.
     ''' </summary>
-    Private myDataType As Integer = 1
+    Private myDataType As Integer = IS_Compass
 #End Region ' Fields
 
 #Region "public Property"

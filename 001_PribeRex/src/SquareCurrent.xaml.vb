@@ -7,7 +7,7 @@ Public Class SquareCurrent
     ''' <summary>
     ''' DataType is only stored and returned here.
     ''' </summary>
-    Dim myDataType As Integer = 32
+    Dim myDataType As Integer = IS_Current
     Private MyDataSource As Integer
 
     Property Data() As common.Idata

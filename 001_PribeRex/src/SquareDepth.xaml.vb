@@ -24,7 +24,7 @@ Public Class SquareDepth
     ''' </summary>
     Private depths(20) As Single
     Private BackBrush, GraphBrush As Brush
-    Private myDataType As Integer = 2
+    Private myDataType As Integer = IS_Depth
     Private mydata As New common.Idata
 
     Public Property DataType() As Integer

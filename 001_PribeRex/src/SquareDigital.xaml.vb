@@ -65,7 +65,7 @@ Public Class SquareDigital
             ' Each code is a single bit value. Any other DataType leaves the middle label
             ' unchanged.
             Select Case myDataType
-                Case 512
+                Case IS_AWA
                     ang = mydata.AWA
                     ' Angles below 180 are starboard. Those above are shown as the distance from
                     ' 360 with P, so 270 shows "90 P" and 370 shows "10 P".
@@ -78,9 +78,9 @@ Public Class SquareDigital
                             MidLabel.ShowText = Format(Math.Abs(360.0F - ang), "0") & " P"
                         End If
                     End If
-                Case 1024
+                Case IS_AWS
                     MidLabel.ShowText = Format(mydata.AWS, "0.0")
-                Case 2048
+                Case IS_TWA
                     ang = mydata.TWA
                     If ang < 180.0 Then
                         MidLabel.ShowText = Format(ang, "0") & " S"
@@ -91,12 +91,12 @@ Public Class SquareDigital
                             MidLabel.ShowText = Format(Math.Abs(360.0F - ang), "0") & " P"
                         End If
                     End If
-                Case 4096
+                Case IS_TWS
                     MidLabel.ShowText = Format(mydata.TWS, "0.0")
-                Case 256
+                Case IS_COG
                     ' Pads to three digits, so 5 shows "005".
                     MidLabel.ShowText = Format(mydata.COG, "000")
-                Case 128
+                Case IS_SOG
                     ' Below 10 two decimals are shown, so 6.5 shows "6.50", while 12.3 shows
                     ' "12.3".
                     If mydata.SOG < 10 Then
@@ -104,14 +104,14 @@ Public Class SquareDigital
                     Else
                         MidLabel.ShowText = Format(mydata.SOG, "0.0")
                     End If
-                Case 65536
+                Case IS_DTW
                     ' Zero or a negative distance shows "---".
                     If mydata.DTW > 0 Then
                         MidLabel.ShowText = Format(mydata.DTW, "0.00")
                     Else
                         MidLabel.ShowText = "---"
                     End If
-                Case 131072
+                Case IS_DepthDigital
                     ' Over 1000 means no reading. Returning here leaves the alarm background as it
                     ' was.
                     If mydata.Depth > 1000 Then
@@ -135,13 +135,13 @@ Public Class SquareDigital
                     Else
                         MidBack.Visibility = Windows.Visibility.Hidden
                     End If
-                Case 64
+                Case IS_STW
                     If mydata.STW < 10 Then
                         MidLabel.ShowText = Format(mydata.STW, "0.00")
                     Else
                         MidLabel.ShowText = Format(mydata.STW, "0.0")
                     End If
-                Case 16384
+                Case IS_VMGtoWP
                     ' VMG can be negative, so the magnitude picks the precision; -3.2 shows
                     ' "-3.20".
                     If Math.Abs(mydata.VMGWP) < 10 Then
@@ -149,39 +149,39 @@ Public Class SquareDigital
                     Else
                         MidLabel.ShowText = Format(mydata.VMGWP, "0.0")
                     End If
-                Case 8192
+                Case IS_VMGwind
                     If Math.Abs(mydata.VMG) < 10 Then
                         MidLabel.ShowText = Format(mydata.VMG, "0.00")
                     Else
                         MidLabel.ShowText = Format(mydata.VMG, "0.0")
                     End If
-                Case 262144
+                Case IS_Eff
                     ' -1 or below shows "--".
                     If mydata.Eff > -1 Then
                         MidLabel.ShowText = Format(mydata.Eff, "##0.0")
                     Else
                         MidLabel.ShowText = "--"
                     End If
-                Case 524288
+                Case IS_WaterTemp
                     If mydata.WaterTemp > -100 Then
                         MidLabel.ShowText = Format(mydata.WaterTemp, "##0.0")
                     Else
                         MidLabel.ShowText = "--"
                     End If
-                Case 1048576
+                Case IS_AirTemp
                     If mydata.AirTemp > -100 Then
                         MidLabel.ShowText = Format(mydata.AirTemp, "##0.0")
                     Else
                         MidLabel.ShowText = "--"
                     End If
-                Case 4194304
+                Case IS_Bar
                     ' Zero or below shows "--". Pressure is shown without decimals.
                     If mydata.Bar > 0 Then
                         MidLabel.ShowText = Format(mydata.Bar, "###0")
                     Else
                         MidLabel.ShowText = "--"
                     End If
-                Case 2097152
+                Case IS_Heel
                     ' A heel of -100 or less means no reading. Positive heel is starboard,
                     ' negative is port shown as a magnitude, so -4.5 shows "4.5 P".
                     If mydata.Heel > -100 Then
@@ -197,7 +197,7 @@ Public Class SquareDigital
                     Else
                         MidLabel.ShowText = "--"
                     End If
-                Case 16777216
+                Case IS_HDG
                     MidLabel.ShowText = Format(mydata.HDG, "0")
             End Select
         End Set

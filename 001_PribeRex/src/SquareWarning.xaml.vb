@@ -11,7 +11,7 @@ Partial Public Class SquareWarning
     Private isnight As Boolean = False
     Private MyWarnings As New Warnings
     Private WithEvents WarnTimer As New Timers.Timer
-    Private myDataType As Integer = 268435456
+    Private myDataType As Integer = IS_Warning
     Private mydata As Idata = Nothing
     Private MyDataSource As Integer
 

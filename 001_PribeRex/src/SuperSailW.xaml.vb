@@ -19,7 +19,7 @@ Partial Public Class SuperSailW
     Dim ZoomQuadrant As Integer = 0
     Dim SpeedUnitsL As String
     Dim SpeedMultL As Single = 1
-    Dim myDataType As Integer = 16
+    Dim myDataType As Integer = IS_Polar
     Property DataType() As Integer
         Get
             DataType = myDataType

@@ -17,7 +17,7 @@ Partial Public Class TachW
     Private isMetric As Boolean = False
     Private MySpeedUnits As String = ""
     Private myVolunits As String = ""
-    Private myDataType As Integer = 2 ^ 27
+    Private myDataType As Integer = IS_Tach
 
     ''' <summary>
     ''' Set by every setter that changes dial geometry or colours. drawpointer rebuilds the face

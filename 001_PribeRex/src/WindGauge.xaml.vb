@@ -18,7 +18,7 @@ Public Class WindGauge
     Private penwidth As Single
     Private SpeedMultL As Single = 1
     Private BigValue As Byte = 0
-    Private myDataType As Integer = 8
+    Private myDataType As Integer = IS_Wind
     ''' <summary>
     ''' Sets the type of wind data the gauge displays.
     ''' </summary>

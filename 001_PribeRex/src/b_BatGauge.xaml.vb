@@ -10,7 +10,7 @@ Partial Public Class BatGauge
     Private isNight As Boolean = False
     Private isMetric As Boolean = True
 
-    Private MyDataType As Integer = 67108864
+    Private MyDataType As Integer = IS_Battery
     Private MyDataSource As Integer
     Private mydata As common.Idata = New common.Idata
 
