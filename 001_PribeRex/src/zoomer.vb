@@ -4,7 +4,7 @@ Module zoomer
 
     Public ZoomStarted As Boolean = False
     WithEvents zTimer As New System.Windows.Forms.Timer
-    Dim obz As Object
+    Dim TargetWindow As Object
     Dim Target_aspect As Single = 0
     Dim timecount As Integer = 0
     Dim SizeForm As New ShowForm
@@ -25,10 +25,10 @@ Module zoomer
 
 
     Sub StartMaximize(ByVal myform As Window)
-        obz = myform
+        TargetWindow = myform
         Dim mypoint As System.Drawing.Point = Nothing
-        SizeForm.Width = obz.Width
-        SizeForm.Height = obz.Width
+        SizeForm.Width = TargetWindow.Width
+        SizeForm.Height = TargetWindow.Width
         mypoint.X = 0
         mypoint.Y = 0
         SizeForm.WindowStyle = WindowStyle.None
@@ -36,11 +36,11 @@ Module zoomer
         SizeForm.Opacity = 0.5
         SizeForm.Left = mypoint.X
         SizeForm.Width = My.Computer.Screen.WorkingArea.Size.Width
-        obz.opacity = 1
+        TargetWindow.opacity = 1
     End Sub
 
     Sub StartZoom(ByVal myform As Object, ByVal aspect As Single)
-        obz = myform
+        TargetWindow = myform
         ZoomStarted = True
         Target_aspect = aspect
         SizeForm.WindowStyle = WindowStyle.None
@@ -52,10 +52,10 @@ Module zoomer
 
         SizeForm.Opacity = 0.7
         SizeForm.Topmost = True
-        SizeForm.Top = obz.top
-        SizeForm.Height = obz.height
-        SizeForm.Left = obz.left
-        SizeForm.Width = obz.width
+        SizeForm.Top = TargetWindow.top
+        SizeForm.Height = TargetWindow.height
+        SizeForm.Left = TargetWindow.left
+        SizeForm.Width = TargetWindow.width
         SizeForm.Show()
         ' The overlay follows the cursor every 100 ms until EndZoom stops the timer.
         zTimer.Interval = 100
@@ -80,8 +80,8 @@ Module zoomer
         End If
 
         ' From here the point is a size measured from the window's top-left corner.
-        mypoint.X -= obz.left
-        mypoint.Y -= obz.top
+        mypoint.X -= TargetWindow.left
+        mypoint.Y -= TargetWindow.top
         ' A cursor left of or above that corner gives a zero side, as a window size can't be negative.
         If mypoint.X < 0 Then mypoint.X = 0
         If mypoint.Y < 0 Then mypoint.Y = 0
@@ -105,8 +105,8 @@ Module zoomer
         End If
 
         ' The size is clamped after the aspect step, so the ratio can change at the screen edge.
-        If newsize.Width > My.Computer.Screen.WorkingArea.Size.Width - obz.left Then newsize.Width = My.Computer.Screen.WorkingArea.Size.Width - obz.left
-        If newsize.Height > My.Computer.Screen.WorkingArea.Size.Height - obz.top Then newsize.Height = My.Computer.Screen.WorkingArea.Size.Height - obz.top
+        If newsize.Width > My.Computer.Screen.WorkingArea.Size.Width - TargetWindow.left Then newsize.Width = My.Computer.Screen.WorkingArea.Size.Width - TargetWindow.left
+        If newsize.Height > My.Computer.Screen.WorkingArea.Size.Height - TargetWindow.top Then newsize.Height = My.Computer.Screen.WorkingArea.Size.Height - TargetWindow.top
 
         SizeForm.Width = newsize.Width
         SizeForm.Height = newsize.Height
@@ -117,9 +117,9 @@ Module zoomer
         zTimer.Enabled = False
         timecount = 0
 
-        ' StartZoom must have set obz before this runs.
-        obz.width = SizeForm.Width
-        obz.height = SizeForm.Height
+        ' StartZoom must have set TargetWindow before this runs.
+        TargetWindow.width = SizeForm.Width
+        TargetWindow.height = SizeForm.Height
         SizeForm.Hide()
 
     End Sub
@@ -127,9 +127,9 @@ Module zoomer
     Sub EndMaximize()
 
         SizeForm.Opacity = 1
-        SizeForm.Left = obz.left
-        SizeForm.Height = obz.height
-        SizeForm.Width = obz.width
+        SizeForm.Left = TargetWindow.left
+        SizeForm.Height = TargetWindow.height
+        SizeForm.Width = TargetWindow.width
         SizeForm.Show()
     End Sub
 
