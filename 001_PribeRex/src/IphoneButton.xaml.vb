@@ -3,7 +3,7 @@ Imports System.Windows.Media
 Imports System.Windows.Media.Animation
 Public Class IphoneButton
     Dim isnight As Boolean = False
-    Dim nullbrush As New ImageBrush
+    Dim iconBrush As New ImageBrush
     Private Sub IphoneButton_Loaded(sender As Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
         Me.FontFamily = Activate.GlobalFont
 
@@ -20,13 +20,13 @@ Public Class IphoneButton
 
     Public Property IconImage As ImageBrush
         Get
-            Return nullbrush
+            Return iconBrush
         End Get
         Set(value As ImageBrush)
-            nullbrush = value
+            iconBrush = value
             ' Only the image source is copied into the icon fill, so other brush settings are not
             ' applied; Nothing throws here.
-            IconImg.ImageSource = nullbrush.ImageSource
+            IconImg.ImageSource = iconBrush.ImageSource
         End Set
     End Property
     Public Property NightMode As Boolean
