@@ -136,7 +136,7 @@ Partial Public Class SuperSailW
 
     End Property
     Sub drawpointer()
-        Dim TrueSpeed As Single
+        Dim VMG As Single
         Dim TrueDirection As Single
         Dim TrueWindspeed As Single
         Dim TargetSpeed As Single
@@ -234,7 +234,7 @@ Partial Public Class SuperSailW
         End If
         Zoomchange = False
 
-        common.CalcTrueWind(AWSL, AWAL, speedL, TrueWindspeed, TrueDirection, TrueSpeed)
+        common.CalcTrueWind(AWSL, AWAL, speedL, TrueWindspeed, TrueDirection, VMG)
         Twind.TargetAngle = TrueDirection
         ' The whole target curve is rebuilt on every redraw, because the apparent wind speed it
         ' depends on may have changed.

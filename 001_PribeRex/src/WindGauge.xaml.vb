@@ -204,7 +204,7 @@ Public Class WindGauge
         If Not Activate.LibActivated Then Exit Sub
         Dim AWACalc As Double
         Dim TWS As Single
-        Dim TWSCalc As Single
+        Dim VMGCalc As Single
         Dim Size As Single
 
 
@@ -228,7 +228,7 @@ Public Class WindGauge
             Exit Sub
         End If
 
-        CalcTrueWind(AWSL, AWACalc, STWL, TWS, TWAL, TWSCalc)
+        CalcTrueWind(AWSL, AWACalc, STWL, TWS, TWAL, VMGCalc)
         Twind.TargetAngle = TWAL
 
         ' The pointer is updated before the speed check, so it still moves when the speed readouts
@@ -250,7 +250,7 @@ Public Class WindGauge
         Else
             UR.ShowText = Format(Me.AWSL, "#0")
         End If
-        LL.ShowText = Format(TWSCalc, "#0.0")
+        LL.ShowText = Format(VMGCalc, "#0.0")
         If TWS < 10 Then
             LR.ShowText = Format(TWS, "#0.0")
         Else
