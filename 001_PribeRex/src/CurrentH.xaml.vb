@@ -118,33 +118,33 @@ Public Class CurrentH
 
     ''' <summary>
     ''' The current is the ground vector (SOG at COG) minus the water vector (SW at HDG). For
-    ''' example, SOG 6 at 0 with SW 5 at 0 gives a magnitude of 1. myAngle holds that magnitude, not
-    ''' an angle. At SOG 0.01 or below it returns 0 and leaves the ByRef arguments untouched.
+    ''' example, SOG 6 at 0 with SW 5 at 0 gives a magnitude of 1. At SOG 0.01 or below it returns
+    ''' 0 and leaves the ByRef arguments untouched.
     ''' </summary>
     Public Function CurrentMagnitude(ByRef angle As Double, ByRef StartX As Single, ByRef startY As Single) As Single
-        Dim myangle As Double = 0
+        Dim magnitude As Double = 0
         Dim myLength As Double = SOG
-        Dim tmp1X As Single
-        Dim tmp1y As Single
-        Dim tmp2x As Single
-        Dim tmp2y As Single
-        Dim tmpx As Single
-        Dim tmpY As Single
+        Dim groundX As Single
+        Dim groundY As Single
+        Dim waterX As Single
+        Dim waterY As Single
+        Dim currentX As Single
+        Dim currentY As Single
 
         ' This guard also keeps the divisions by SOG below from dividing by zero.
         If SOG > 0.01 Then
-            common.PolarToRect(myLength, myCOG, tmp1X, tmp1y)
+            common.PolarToRect(myLength, myCOG, groundX, groundY)
             myLength = SW
-            common.PolarToRect(myLength, myHDG, tmp2x, tmp2y)
-            tmpx = tmp1X - tmp2x
-            tmpY = tmp1y - tmp2y
-            angle = common.PolarAngfromRect(tmpx, tmpY)
-            myAngle = Math.Sqrt(tmpx * tmpx + tmpY * tmpY)
-            StartX = tmp2x / SOG
-            startY = tmp2y / SOG
+            common.PolarToRect(myLength, myHDG, waterX, waterY)
+            currentX = groundX - waterX
+            currentY = groundY - waterY
+            angle = common.PolarAngfromRect(currentX, currentY)
+            magnitude = Math.Sqrt(currentX * currentX + currentY * currentY)
+            StartX = waterX / SOG
+            startY = waterY / SOG
         End If
 
-        Return myAngle
+        Return magnitude
     End Function
 
     Dim myCurrentAngle As Single = 0.0F
