@@ -6,7 +6,7 @@ Imports System.Windows.Media
 ''' </summary>
 Partial Public Class CompassDial
     Dim isnight As Boolean = False
-    Dim CTS As Single = 0    'desired heading based on wind
+    Dim HDGtopL As Single = 0    'heading turned to the top of the card
     Dim Mylinebrush As Brushes
     Dim MyTextbrush As SolidColorBrush
     Dim UpdateFirst As Boolean = True ' Need to draw once if canvas size is known say 100 x 100
@@ -145,11 +145,11 @@ Partial Public Class CompassDial
     ''' </summary>
     Property HDGtop() As Single
         Get
-            Return CTS
+            Return HDGtopL
         End Get
         Set(ByVal value As Single)
-            CTS = value
-            CardAngle.Angle = -CTS ' the mark on the compass to show compass heading
+            HDGtopL = value
+            CardAngle.Angle = -HDGtopL ' the mark on the compass to show compass heading
         End Set
     End Property
 
