@@ -212,8 +212,8 @@ Partial Public Class DepthGraph
         Dim x As Single
         Dim i As Integer
         Dim zeroY As Integer = 0        'bottom of graph
-        Dim botX As Integer = 630       'bottom of graph
-        Dim topx As Integer = 930       'right side of graph
+        Dim botY As Integer = 630       'bottom of graph
+        Dim rightX As Integer = 930       'right side of graph
         Dim pointArray(22) As Point     'graph point array
         If depthCount > 19 Then         'wait for the first 20 values
 
@@ -222,16 +222,16 @@ Partial Public Class DepthGraph
             ' and i=20 lands at x=0.
             dx = 46.5F
             For i = 0 To 20   'calculate the graph point array values
-                x = topx - dx * i                   'x and y are the screen coordinates
+                x = rightX - dx * i                   'x and y are the screen coordinates
                 If depths(i) < DepthMaxL Then
                     ' Example: metric full scale 20 and depth 5 give Y = 5 * 630 / 20 = 157.5.
                     ' Depths at or beyond full scale sit on the bottom edge.
-                    Y = depths(i) * botX / DepthMaxL + zeroY
+                    Y = depths(i) * botY / DepthMaxL + zeroY
                     pointArray(i).X = x
                     pointArray(i).Y = Y
                 Else
                     pointArray(i).X = x
-                    pointArray(i).Y = botX
+                    pointArray(i).Y = botY
                 End If
 
 
@@ -240,9 +240,9 @@ Partial Public Class DepthGraph
             ' Two bottom corners close the shape so Fill shades the band between the depth line
             ' and the bottom of the graph.
             pointArray(21).X = 0
-            pointArray(21).Y = botX
-            pointArray(22).X = topx
-            pointArray(22).Y = botX
+            pointArray(21).Y = botY
+            pointArray(22).X = rightX
+            pointArray(22).Y = botY
             ' The alarm tests only the latest depth. Red overrides the night colour.
             If DepthL <= AlarmDepthL And AlarmOnL Then
                 'display brush in red
