@@ -160,7 +160,7 @@ Public Class SquareDepth
     End Property
     Private Sub ShowDepth()
         Dim margin As Single = 0.0
-        Dim y, gw, xoffset, xscale As Integer
+        Dim y, graphHeight, xoffset, xscale As Integer
         Dim gp(22) As System.Windows.Point
         Dim ax, ay As Single
 
@@ -170,7 +170,7 @@ Public Class SquareDepth
         xoffset = 0
         ' These match the 930 by 820 Canvas in the XAML, which the Viewbox stretches, so the
         ' points are in canvas units. Change both together.
-        gw = 820
+        graphHeight = 820
         xscale = 930
         If DepthL > DepthMaxL * 2 Then
             Dgraph.Opacity = 0
@@ -187,20 +187,20 @@ Public Class SquareDepth
                 ' Depth maps to canvas height; for example 5 m on the 20 m scale gives 5 * 820 /
                 ' 20 = 205. Depths at or past the scale maximum sit on the bottom edge.
                 If depths(i) < DepthMaxL Then
-                    ay = (depths(i) * gw / DepthMaxL + xoffset)
+                    ay = (depths(i) * graphHeight / DepthMaxL + xoffset)
                     gp(i).X = ax
                     gp(i).Y = ay
                 Else
                     gp(i).X = ax
-                    gp(i).Y = gw
+                    gp(i).Y = graphHeight
                 End If
             Next
             ' Two points below the canvas close the shape under the profile, so the fill shows the
             ' seabed. ClipToBounds hides the part below 820.
             gp(21).X = 0
-            gp(21).Y = gw * 2
+            gp(21).Y = graphHeight * 2
             gp(22).X = xscale
-            gp(22).Y = gw * 2
+            gp(22).Y = graphHeight * 2
             ' The alarm uses only the current depth, and red overrides the night colour.
             If DepthL <= AlarmDepthL And AlarmOnL Then
                 Dgraph.Fill = Brushes.Red
