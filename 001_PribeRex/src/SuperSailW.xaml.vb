@@ -282,31 +282,31 @@ Partial Public Class SuperSailW
         ay = 10        'degrees between minor divisions
 
         If MaxSpeed < 5 Then MaxSpeed = 5
-        Dim midpoint As Single
+        Dim ringSpacing As Single
         ' Rings are one speed unit apart. With MaxSpeed 10 that is 35 units, so ring 4 has radius
         ' 140, a margin of 360 and a diameter of 280.
-        midpoint = penwidth / MaxSpeed
+        ringSpacing = penwidth / MaxSpeed
 
-        Dim hexBorderGrid As New Ellipse
+        Dim ring As New Ellipse
         Dim margin As New System.Windows.Thickness
-        Dim tp1, tp2 As Single
+        Dim diameter, ringMargin As Single
 
         For z = 1 To MaxSpeed
             'Draw ellipse
-            tp2 = 500 - (z * midpoint)
+            ringMargin = 500 - (z * ringSpacing)
 
-            tp1 = (2 * z * midpoint)
+            diameter = (2 * z * ringSpacing)
 
-            hexBorderGrid = New Ellipse
-            margin.Top = tp2
-            margin.Left = tp2
+            ring = New Ellipse
+            margin.Top = ringMargin
+            margin.Left = ringMargin
 
-            hexBorderGrid.Margin = margin
-            hexBorderGrid.Height = tp1
-            hexBorderGrid.Width = tp1
-            hexBorderGrid.StrokeThickness = 3
-            hexBorderGrid.Stroke = Activate.MyAccent
-            DialFace.Children.Add(hexBorderGrid)
+            ring.Margin = margin
+            ring.Height = diameter
+            ring.Width = diameter
+            ring.StrokeThickness = 3
+            ring.Stroke = Activate.MyAccent
+            DialFace.Children.Add(ring)
         Next
 
         Dim ScaleLine As New Line
