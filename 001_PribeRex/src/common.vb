@@ -137,19 +137,19 @@ Public Module common
     ''' </summary>
     Public Sub CalcTrueWind(ByVal AWSpeed As Double, ByVal AWangle As Double, ByVal BoatSpeed As Double, ByRef TWSpeed As Double, ByRef TWangle As Double, ByRef VMG As Double)
         Dim Boat, Height, Baseline, thetaR As Double
-        Dim test As Double
+        Dim foldAngle As Double
 
         ' Port angles are folded onto the starboard half and mirrored back at the end, so 270 is
         ' worked as 90.
-        test = AWangle
-        If test > 180 _
-            And test < 360 Then
-            test = Math.Abs(-(360 - test))
+        foldAngle = AWangle
+        If foldAngle > 180 _
+            And foldAngle < 360 Then
+            foldAngle = Math.Abs(-(360 - foldAngle))
         End If
 
-        ' cos(90 - test) equals sin(test), so Height is the cross-boat part of the apparent wind
+        ' cos(90 - foldAngle) equals sin(foldAngle), so Height is the cross-boat part of the apparent wind
         ' and Boat is the part along the bow.
-        thetaR = Radians(90 - test)
+        thetaR = Radians(90 - foldAngle)
         Height = AWSpeed * Math.Cos(thetaR)
         Boat = AWSpeed * Math.Sin(thetaR)
         Baseline = Boat - BoatSpeed
@@ -159,7 +159,7 @@ Public Module common
         If Height <> 0 Then
             TWangle = 90 - Degrees(Math.Atan(Baseline / Height))
         Else
-            TWangle = test
+            TWangle = foldAngle
         End If
         ' Within 1 degree of dead astern the apparent angle is passed through unchanged.
         If Math.Abs(AWangle - 180) < 1 Then TWangle = AWangle
