@@ -89,7 +89,7 @@ Partial Public Class SquareWarning
     ''' </summary>
     Private Sub WarnTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles WarnTimer.Elapsed
 
-        Static WarningCount As Integer = 0
+        Static WarningIndex As Integer = 0
         Static LastWarnLabelCount As Integer = 0
 
         Static Iterations As Integer = 0
@@ -107,7 +107,7 @@ Partial Public Class SquareWarning
         If currentWarningCount > 0 Then
 
             If Iterations = 0 Then
-                WarningCount = MyWarnings.aa()
+                WarningIndex = MyWarnings.aa()
             End If
             Iterations += 1
 
@@ -124,7 +124,7 @@ Partial Public Class SquareWarning
         'tick = 3: warning inactive
 
         If Iterations < 3 Then
-            WarnLabel.Warning = MyWarnings.Item(WarningCount)
+            WarnLabel.Warning = MyWarnings.Item(WarningIndex)
             WarnLabel.WarningActive = True
         Else
             WarnLabel.WarningActive = False
@@ -132,10 +132,10 @@ Partial Public Class SquareWarning
 
         'tick = 4: move to the next warning and put 1 back in tick
         If Iterations = 4 Then
-            WarningCount -= 1
-            If WarningCount = 0 Then
+            WarningIndex -= 1
+            If WarningIndex = 0 Then
 
-                WarningCount = MyWarnings.aa()
+                WarningIndex = MyWarnings.aa()
             End If
 
             Iterations = 1
