@@ -22,10 +22,10 @@ Partial Class CompassPanel
     ''' </summary>
     Private Sub UserControl_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MyBase.Loaded
         ' force compass to night mode bug in dial
-        Dim myset As Boolean = isNight
+        Dim savedNight As Boolean = isNight
         Me.FontFamily = GlobalFont
         NightMode = True
-        NightMode = myset
+        NightMode = savedNight
         CTSL = -1
     End Sub
 

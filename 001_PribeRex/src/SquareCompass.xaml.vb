@@ -197,11 +197,11 @@ Public Class SquareCompass
     Private Sub UserControl_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded
         Me.FontFamily = Activate.GlobalFont
         'global night mode
-        Dim temp As Boolean = isNight
+        Dim savedNight As Boolean = isNight
         ' Setting True and then the stored value sends every child a change, not only a repeat of
         ' its current value.
         NightMode = True
-        NightMode = temp
+        NightMode = savedNight
         ' Only the field is reset. The CTS text and the compass are not updated.
         CTSL = -1.0
     End Sub
