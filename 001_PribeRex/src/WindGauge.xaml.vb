@@ -44,17 +44,17 @@ Public Class WindGauge
         Dim MajorY As Single
         Dim MinorX As Single
         Dim MinorY As Single
-        Dim TempAngle As Single
+        Dim greenStart As Single
         Dim MajorAngle As Single
         Dim MinorAngle As Single
         Dim MinorIndex As Integer
         Dim MinorStep As Integer
         Dim minorInc As Single
-        Dim MajorLen As Single
+        Dim MajorSpacing As Single
         Dim DriftIncr As Single
         Dim FatLine As Line
-        Dim thisAngle As Single
-        Dim arcWidth As Single
+        Dim arcSpan As Single
+        Dim redStart As Single
         Dim Radius As Single
 
         ' Builds the dial face for a square of side Size. PrincY (half of Size) is the centre
@@ -68,8 +68,8 @@ Public Class WindGauge
         ' the old ones.
         DialFace.Children.Clear()
         DriftIncr = 0
-        thisAngle = 60
-        arcWidth = 300
+        arcSpan = 60
+        redStart = 300
 
         FatRed = New Polyline
         TxtPos = New Point
@@ -83,7 +83,7 @@ Public Class WindGauge
             DriftIncr = MinorIndex / 10
 
             PolarToRect(Radius * 0.8,
-                        arcWidth + (DriftIncr) * thisAngle,
+                        redStart + (DriftIncr) * arcSpan,
                         MinorX, MinorY)
             TxtPos = New Point
             TxtPos.X = MinorX + PrincY
@@ -98,7 +98,7 @@ Public Class WindGauge
         DialFace.Children.Add(FatRed)
 
         '-----------
-        TempAngle = 0
+        greenStart = 0
         ' Green arc from 0 to 60 degrees, mirroring the red arc on the other side of zero.
         FatRed = New Polyline
         MinorIndex = 0
@@ -106,7 +106,7 @@ Public Class WindGauge
             DriftIncr = MinorIndex / 10
 
             PolarToRect(Radius * 0.8,
-                        TempAngle + DriftIncr * thisAngle,
+                        greenStart + DriftIncr * arcSpan,
                         MinorX, MinorY)
             TxtPos = New Point
             TxtPos.X = MinorX + PrincY
@@ -121,13 +121,13 @@ Public Class WindGauge
         'Major scale marks
         MinorStep = 0
         FatLine = New Line
-        MajorLen = 30
+        MajorSpacing = 30
         minorInc = 10
         MinorAngle = 0
         ' Thirteen major marks from -180 to +180 in 30-degree steps, so the first and last fall on
         ' the same spot.
         For MinorIndex = 0 To 12
-            MajorAngle = MajorLen * MinorIndex - 180
+            MajorAngle = MajorSpacing * MinorIndex - 180
             PolarToRect(Radius * 0.75, MajorAngle, MinorX, MinorY)
             PolarToRect(Radius * 0.95, MajorAngle, MajorX, MajorY)
             FatLine = New Line
