@@ -10,7 +10,7 @@ Module BSTDatatypes
         ''' <summary>
         ''' Marshals as a fixed 234-byte block; keep it equal to cBSTType1MaxLen.
         ''' </summary>
-        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=234)> Public Data() As Byte
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=cBSTType1MaxLen)> Public Data() As Byte
     End Structure
 
 
