@@ -31,13 +31,12 @@ Public Class IPhoneSender
         End Set
     End Property
     Public Sub SendString(message As String)
-        Dim numbytes As Integer
         Try
             ' Errors are swallowed, so a failed send simply drops the message.
             Client.Connect(MyIPstring, MyPort)
             ' ASCII encoding replaces non-ASCII characters with '?'.
             MyBytes = Encoding.ASCII.GetBytes(message)
-            numbytes = Client.Send(MyBytes, MyBytes.Length)
+            Client.Send(MyBytes, MyBytes.Length)
         Catch
         End Try
     End Sub

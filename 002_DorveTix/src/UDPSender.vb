@@ -24,26 +24,24 @@ Public Class UDPSender
         End Set
     End Property
     Public Sub SendString(message As String)
-        Dim numbytes As Integer
         ' Connecting before every send makes a changed IPstring or PortNum apply on the next call.
         ' Unlike SendBytes, socket errors here reach the caller.
         Client.Connect(MyIPstring, MyPort)
         ' ASCII encoding turns any non-ASCII character into '?'.
         MyBytes = Encoding.ASCII.GetBytes(message)
-        numbytes = Client.Send(MyBytes, MyBytes.Length)
+        Client.Send(MyBytes, MyBytes.Length)
     End Sub
     Public Sub SendBytes(Dbytes() As Byte)
-        Dim numbytes As Integer
         ' Any failure, even on the first port, silently skips the remaining ports.
         Try
             Client.Connect(MyIPstring, MyPort)
-            numbytes = Client.Send(Dbytes, Dbytes.Length)
+            Client.Send(Dbytes, Dbytes.Length)
             ' Each packet goes to three consecutive ports; with the default, 52101, 52102 and
             ' 52103.
             Client.Connect(MyIPstring, MyPort + 1)
-            numbytes = Client.Send(Dbytes, Dbytes.Length)
+            Client.Send(Dbytes, Dbytes.Length)
             Client.Connect(MyIPstring, MyPort + 2)
-            numbytes = Client.Send(Dbytes, Dbytes.Length)
+            Client.Send(Dbytes, Dbytes.Length)
         Catch ex As Exception
 
         End Try
