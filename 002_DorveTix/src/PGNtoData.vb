@@ -427,7 +427,6 @@ Public Module PGNtoData
         End If
 
         Data2000.MyEnviron.SID = PGN.Data(0)
-        Dim tp As Byte = PGN.Data(1)
         Select Case PGN.Data(2)
             Case 1
                 If Found311AirTemp = False Then
@@ -456,7 +455,6 @@ Public Module PGNtoData
 
 
         Data2000.MyEnviron.SID = PGN.Data(0)
-        Dim Type As Byte = PGN.Data(1) 'called instance in n2k docs
         Dim PressSource As Byte = PGN.Data(2)
 
         Select Case PressSource
