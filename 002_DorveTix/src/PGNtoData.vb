@@ -211,7 +211,7 @@ Public Module PGNtoData
     End Sub
 
     Public Sub Set129025Data(PGN As sN2KMsg)
-        Dim l As Double
+        Dim Latitude As Double
         Static LL1Source As Byte = 0
 
 
@@ -222,12 +222,12 @@ Public Module PGNtoData
         End If
 
 
-        l = System.BitConverter.ToInt32(PGN.Data, 0) * 0.0000001
+        Latitude = System.BitConverter.ToInt32(PGN.Data, 0) * 0.0000001
 
-        If Math.Abs(l) > 90 Then Exit Sub ' data corrupt (15Feb2020)
+        If Math.Abs(Latitude) > 90 Then Exit Sub ' data corrupt (15Feb2020)
 
 
-        Data2000.MyGPSLL.latitude = l
+        Data2000.MyGPSLL.latitude = Latitude
         Data2000.MyGPSLL.longitude = System.BitConverter.ToInt32(PGN.Data, 4) * 0.0000001
         Data2000.MyGPSLL.Timestamp = DateTime.UtcNow
 
@@ -394,13 +394,13 @@ Public Module PGNtoData
 
         Data2000.MyEnviron.SID = PGN.Data(0)
 
-        Dim hum As Byte = CByte((PGN.Data(1) And 1) + (PGN.Data(1) And 2) + (PGN.Data(1) And 4) + (PGN.Data(1) And 8) + (PGN.Data(1) And 16) + (PGN.Data(1) And 32))
+        Dim TempSource As Byte = CByte((PGN.Data(1) And 1) + (PGN.Data(1) And 2) + (PGN.Data(1) And 4) + (PGN.Data(1) And 8) + (PGN.Data(1) And 16) + (PGN.Data(1) And 32))
 
-        If hum = 1 Then ' temperature actual
+        If TempSource = 1 Then ' temperature actual
             Data2000.MyEnviron.Ambient = System.BitConverter.ToUInt16(PGN.Data, 2) * 0.01
             Found311AirTemp = True
             Data2000.MyEnviron.AmbTime = DateTime.UtcNow
-        ElseIf hum = 0 Then
+        ElseIf TempSource = 0 Then
             Data2000.MyEnviron.Water = System.BitConverter.ToUInt16(PGN.Data, 2) * 0.01
             Found311WaterTemp = True
             Data2000.MyEnviron.WaterTime = DateTime.UtcNow
@@ -505,14 +505,14 @@ Public Module PGNtoData
         End If
 
 
-        Dim time1 As UInt32
-        Dim time2 As UInt32
-        time1 = System.BitConverter.ToUInt32(PGN.Data, 6)
+        Dim LogDistance As UInt32
+        Dim TripDistance As UInt32
+        LogDistance = System.BitConverter.ToUInt32(PGN.Data, 6)
 
-        time2 = System.BitConverter.ToUInt32(PGN.Data, 10)    ' can choose trip later if coded.
+        TripDistance = System.BitConverter.ToUInt32(PGN.Data, 10)    ' can choose trip later if coded.
 
 
-        Data2000.MyBoatSpeed.ODO = time1
+        Data2000.MyBoatSpeed.ODO = LogDistance
 
 
     End Sub
@@ -520,7 +520,7 @@ Public Module PGNtoData
     Public Sub set127504Data(PGN As sN2KMsg)
         Dim GenNumber As Byte = 0
         Dim Numlines As Byte = 0
-        Dim SourceInstance As Integer = 0
+        Dim DataIndex As Integer = 0
 
         GenNumber = PGN.Data(0)
         Numlines = PGN.Data(1)
@@ -534,27 +534,27 @@ Public Module PGNtoData
         ReDim Data2000.MyGenerators(GenNumber).Lines(Numlines)
 
 
-        SourceInstance = 2
+        DataIndex = 2
 
-        For zz As Integer = 1 To Numlines
-            Data2000.MyGenerators(GenNumber).Lines(zz).LineNum = BitValue(1, PGN.Data(SourceInstance)) + BitValue(2, PGN.Data(SourceInstance)) * 2
-            Data2000.MyGenerators(GenNumber).Lines(zz).WaveForm = BitValue(3, PGN.Data(SourceInstance)) + BitValue(4, PGN.Data(SourceInstance)) * 2 + BitValue(5, PGN.Data(SourceInstance)) * 4
+        For LineNo As Integer = 1 To Numlines
+            Data2000.MyGenerators(GenNumber).Lines(LineNo).LineNum = BitValue(1, PGN.Data(DataIndex)) + BitValue(2, PGN.Data(DataIndex)) * 2
+            Data2000.MyGenerators(GenNumber).Lines(LineNo).WaveForm = BitValue(3, PGN.Data(DataIndex)) + BitValue(4, PGN.Data(DataIndex)) * 2 + BitValue(5, PGN.Data(DataIndex)) * 4
 
-            SourceInstance = SourceInstance + 1
-            Data2000.MyGenerators(GenNumber).Lines(zz).Voltage = System.BitConverter.ToUInt16(PGN.Data, SourceInstance) * 0.01
-            SourceInstance = SourceInstance + 2
-            Data2000.MyGenerators(GenNumber).Lines(zz).Current = System.BitConverter.ToUInt16(PGN.Data, SourceInstance) * 0.1
-            SourceInstance = SourceInstance + 2
-            Data2000.MyGenerators(GenNumber).Lines(zz).Freq = System.BitConverter.ToUInt16(PGN.Data, SourceInstance) * 0.01
-            SourceInstance = SourceInstance + 2
-            Data2000.MyGenerators(GenNumber).Lines(zz).BreakSize = System.BitConverter.ToUInt16(PGN.Data, SourceInstance) * 0.1
-            SourceInstance = SourceInstance + 2
-            Data2000.MyGenerators(GenNumber).Lines(zz).PowerW = System.BitConverter.ToUInt32(PGN.Data, SourceInstance)
-            SourceInstance = SourceInstance + 4
-            Data2000.MyGenerators(GenNumber).Lines(zz).VAR = System.BitConverter.ToUInt32(PGN.Data, SourceInstance)
-            SourceInstance = SourceInstance + 4
-            Data2000.MyGenerators(GenNumber).Lines(zz).PowerFactor = PGN.Data(SourceInstance) * 0.01
-            SourceInstance = SourceInstance + 1
+            DataIndex = DataIndex + 1
+            Data2000.MyGenerators(GenNumber).Lines(LineNo).Voltage = System.BitConverter.ToUInt16(PGN.Data, DataIndex) * 0.01
+            DataIndex = DataIndex + 2
+            Data2000.MyGenerators(GenNumber).Lines(LineNo).Current = System.BitConverter.ToUInt16(PGN.Data, DataIndex) * 0.1
+            DataIndex = DataIndex + 2
+            Data2000.MyGenerators(GenNumber).Lines(LineNo).Freq = System.BitConverter.ToUInt16(PGN.Data, DataIndex) * 0.01
+            DataIndex = DataIndex + 2
+            Data2000.MyGenerators(GenNumber).Lines(LineNo).BreakSize = System.BitConverter.ToUInt16(PGN.Data, DataIndex) * 0.1
+            DataIndex = DataIndex + 2
+            Data2000.MyGenerators(GenNumber).Lines(LineNo).PowerW = System.BitConverter.ToUInt32(PGN.Data, DataIndex)
+            DataIndex = DataIndex + 4
+            Data2000.MyGenerators(GenNumber).Lines(LineNo).VAR = System.BitConverter.ToUInt32(PGN.Data, DataIndex)
+            DataIndex = DataIndex + 4
+            Data2000.MyGenerators(GenNumber).Lines(LineNo).PowerFactor = PGN.Data(DataIndex) * 0.01
+            DataIndex = DataIndex + 1
         Next
 
     End Sub
