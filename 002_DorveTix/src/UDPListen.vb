@@ -8,9 +8,9 @@ Imports System.Threading
 Public Class UDPListen
 
     Private MyPort As Integer = 52101
-    Private RemoteIpEndPoint1 As New IPEndPoint(IPAddress.Any, MyPort)
-    Private RemoteIpEndPoint2 As New IPEndPoint(IPAddress.Any, MyPort + 1)
-    Private RemoteIpEndPoint3 As New IPEndPoint(IPAddress.Any, MyPort + 2)
+    Private LocalEndPoint1 As New IPEndPoint(IPAddress.Any, MyPort)
+    Private LocalEndPoint2 As New IPEndPoint(IPAddress.Any, MyPort + 1)
+    Private LocalEndPoint3 As New IPEndPoint(IPAddress.Any, MyPort + 2)
     Private Client As UdpClient
     Private ListThread As Thread
     Private Shuttingdown As Boolean = False
@@ -25,9 +25,9 @@ Public Class UDPListen
             ' New endpoints take effect only on the next Start; a client already bound keeps its
             ' port.
             MyPort = value
-            RemoteIpEndPoint1 = New IPEndPoint(IPAddress.Any, MyPort)
-            RemoteIpEndPoint2 = New IPEndPoint(IPAddress.Any, MyPort + 1)
-            RemoteIpEndPoint3 = New IPEndPoint(IPAddress.Any, MyPort + 2)
+            LocalEndPoint1 = New IPEndPoint(IPAddress.Any, MyPort)
+            LocalEndPoint2 = New IPEndPoint(IPAddress.Any, MyPort + 1)
+            LocalEndPoint3 = New IPEndPoint(IPAddress.Any, MyPort + 2)
         End Set
     End Property
     ' message received
@@ -91,19 +91,19 @@ Public Class UDPListen
 
     Public Function Start() As Boolean
         Try
-            Client = New UdpClient(RemoteIpEndPoint1)
+            Client = New UdpClient(LocalEndPoint1)
             MyOpenPort = 1
             NewInitialize()
             Return True
         Catch
             Try
-                Client = New UdpClient(RemoteIpEndPoint2)
+                Client = New UdpClient(LocalEndPoint2)
                 MyOpenPort = 2
                 NewInitialize()
                 Return True
             Catch
                 Try
-                    Client = New UdpClient(RemoteIpEndPoint3)
+                    Client = New UdpClient(LocalEndPoint3)
                     MyOpenPort = 3
                     NewInitialize()
                     Return True
