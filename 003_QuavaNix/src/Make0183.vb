@@ -131,7 +131,7 @@ Public Module Make0183
     End Sub
     Public Sub SendVDR(ByVal data As PribeRex.common.Idata, ByVal outPort1 As String, outbaud1 As Integer, ByVal outPort2 As String, outbaud2 As Integer)
         Dim outstr As String = ""
-        Dim setSTW, setCOG, driftspeed, setMagCOG As Double
+        Dim setCOG, driftspeed, setMagCOG As Double
         setMagCOG = 0
         setCOG = 0
 
@@ -291,7 +291,7 @@ Public Module Make0183
         Return AddChecksum(rs)
     End Function
     Public Sub MakeAll0183PGN(ByVal InData As DorveTix.AllData, ByVal ExpireS As Long)
-        Dim mydata(-1) As Byte, i As Integer
+        Dim mydata(-1) As Byte
         Dim PGN As DorveTix.NMEA2000_Datatypes.sN2KMsg
         Try
 
@@ -475,7 +475,6 @@ Public Module Make0183
     Public Function DriftMagnitude(ByVal COG As Double, ByVal SOG As Double, ByVal STW As Double, ByVal HDG As Double, ByRef angle As Double) As Double
         Dim magnitude, altspd As Double
         Dim COGy, COGx, driftx, drifty, x3, y3 As Single
-        Dim setmag, setang As Double
         magnitude = 0
         altspd = SOG
         If SOG > 0.01 Then

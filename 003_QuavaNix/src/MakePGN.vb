@@ -717,9 +717,7 @@ Public Module MakePGN
                 Msg.Data(5) = P(2)
                 Msg.Data(6) = P(3)
                 'Reserved
-                Dim BY As Byte
-                BY = 255
-                Msg.Data(7) = BY
+                Msg.Data(7) = 255
                 Msg.Length = 8
 
             Catch ex As Exception
@@ -769,7 +767,6 @@ Public Module MakePGN
 #Region "126992 SystemTime"
     '**************************************************************************************************************************************** 
     Public Function Make126992(ByVal D As DorveTix.PGNcommon.Date_Time) As DorveTix.NMEA2000_Datatypes.sN2KMsg
-        Dim dt As DateTime = System.DateTime.UtcNow
         Dim Msg As New DorveTix.NMEA2000_Datatypes.sN2KMsg
 
         Try
