@@ -900,7 +900,7 @@ Public Module MakePGN
 #Region "EngineCalcs"
     Public Function FuelBurn(ByVal KW As Single) As Single
         ' For example, 100 kW gives 100 × 0.2597560975609756 × 0.001 ≈ 0.02598.
-        FuelBurn = KW * 0.2597560975609756 * 0.001
+        FuelBurn = KW * DorveTix.PGNcommon.LitersPerKWH * 0.001
     End Function
 
 #End Region
