@@ -31,21 +31,21 @@ Public Module Make0183
         Return s
     End Function
     Public Function RMC0183(ByVal daytime As DateTime, ByVal LL As DorveTix.PGNcommon.GPSLL, ByVal course As DorveTix.PGNcommon.GPSCourse, ByVal var As DorveTix.PGNcommon.MagVar) As String
-        Dim rs, mstr As String
+        Dim rs, dateStr As String
         Dim deg As Integer
         Dim mins, val As Double
         rs = "GPRMC,"
-        Dim hour, min, sec As Integer, msec As Double, mystr As String
+        Dim hour, min, sec As Integer, msec As Double, timeStr As String
         With Date.UtcNow
             hour = .Hour
             min = .Minute
             sec = .Second
             msec = .Millisecond
             ' The year field is two digits, Year minus 2000.
-            mstr = CommonStuff.USformat(.Day, "00") & CommonStuff.USformat(.Month, "00") & CommonStuff.USformat(.Year - 2000, "00")
+            dateStr = CommonStuff.USformat(.Day, "00") & CommonStuff.USformat(.Month, "00") & CommonStuff.USformat(.Year - 2000, "00")
         End With
-        mystr = CommonStuff.USformat(hour, "00") & CommonStuff.USformat(min, "00") & CommonStuff.USformat(sec, "00") & "." & CommonStuff.USformat(msec, "000") & ","
-        rs = rs & mystr & "A,"
+        timeStr = CommonStuff.USformat(hour, "00") & CommonStuff.USformat(min, "00") & CommonStuff.USformat(sec, "00") & "." & CommonStuff.USformat(msec, "000") & ","
+        rs = rs & timeStr & "A,"
         val = Math.Abs(LL.latitude)
         deg = Int(val)
         ' Degrees are split into whole degrees and decimal minutes, so 37.5 becomes "3730.00000".
@@ -62,7 +62,7 @@ Public Module Make0183
         Else
             rs = rs & CommonStuff.USformat(PribeRex.SCommonStuff.DegreesTo360(course.COG + var.Variation), "0.0") & ","
         End If
-        rs = rs & mstr & "," & CommonStuff.USformat(System.Math.Abs(PribeRex.SCommonStuff.Degrees(var.Variation)), "0.00") & "," & CommonStuff.EorW(var.Variation)
+        rs = rs & dateStr & "," & CommonStuff.USformat(System.Math.Abs(PribeRex.SCommonStuff.Degrees(var.Variation)), "0.00") & "," & CommonStuff.EorW(var.Variation)
         RMC0183 = AddChecksum(rs)
     End Function
     Public Sub send0183(ByVal data As DorveTix.AllData, ByVal outPort1 As String, outbaud1 As Integer, ByVal outPort2 As String, outbaud2 As Integer, sendHDG As Boolean)
@@ -204,8 +204,8 @@ Public Module Make0183
         Dim deg As Integer
         Dim mins, val As Double
         rs = "GPGLL,"
-        Dim hour, min, sec As Integer, msec As Double, mystr As String
-        mystr = ""
+        Dim hour, min, sec As Integer, msec As Double, timeStr As String
+        timeStr = ""
         val = Math.Abs(LL.latitude)
         ' Whole degrees take two digits for latitude and three for longitude, so 5.25 gives "0515.00000".
         deg = Int(val)
@@ -221,8 +221,8 @@ Public Module Make0183
             sec = .Second
             msec = .Millisecond
         End With
-        mystr = CommonStuff.USformat(hour, "00") & CommonStuff.USformat(min, "00") & CommonStuff.USformat(sec, "00") & "." & CommonStuff.USformat(msec, "000") & ","
-        rs = rs & mystr & "A"
+        timeStr = CommonStuff.USformat(hour, "00") & CommonStuff.USformat(min, "00") & CommonStuff.USformat(sec, "00") & "." & CommonStuff.USformat(msec, "000") & ","
+        rs = rs & timeStr & "A"
 
         Return AddChecksum(rs)
 
