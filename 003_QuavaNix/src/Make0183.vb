@@ -375,7 +375,7 @@ Public Module Make0183
         Dim outstr As String = ""
         Dim values(11) As String
         Dim indx1, indx2, ival, j As Integer
-        Dim cord, ud As String
+        Dim steerDir, xteUnits As String
 
         Try
             ' Characters 4 to 6 are the sentence type after "$" and a two-letter talker, so
@@ -420,14 +420,14 @@ Public Module Make0183
                 Next
                 If values(3) <> "" Then
                     S2Data.MyXTE.XTE = Val(values(3))
-                    cord = values(4)
-                    If cord = "L" Then S2Data.MyXTE.XTE = -S2Data.MyXTE.XTE
-                    ud = values(5)
-                    If ud = "N" Then
+                    steerDir = values(4)
+                    If steerDir = "L" Then S2Data.MyXTE.XTE = -S2Data.MyXTE.XTE
+                    xteUnits = values(5)
+                    If xteUnits = "N" Then
                         ' Cross track error is stored in metres, so 0.10 NM becomes 185.2. Any
                         ' unit other than N or K is kept unscaled.
                         S2Data.MyXTE.XTE = 1852 * S2Data.MyXTE.XTE
-                    ElseIf ud = "K" Then
+                    ElseIf xteUnits = "K" Then
                         S2Data.MyXTE.XTE = S2Data.MyXTE.XTE * 1000
                     End If
                     S2Data.MyXTE.Timestamp = System.DateTime.UtcNow
