@@ -474,15 +474,15 @@ Public Module Make0183
     ''' </summary>
     Public Function DriftMagnitude(ByVal COG As Double, ByVal SOG As Double, ByVal STW As Double, ByVal HDG As Double, ByRef angle As Double) As Double
         Dim magnitude, altspd As Double
-        Dim COGy, COGx, driftx, drifty, x3, y3 As Single
+        Dim COGy, COGx, HDGx, HDGy, x3, y3 As Single
         magnitude = 0
         altspd = SOG
         If SOG > 0.01 Then
             CommonStuff.polartorect(altspd, COG, COGx, COGy)
             altspd = STW
-            CommonStuff.polartorect(altspd, HDG, driftx, drifty)
-            x3 = COGx - driftx
-            y3 = COGy - drifty
+            CommonStuff.polartorect(altspd, HDG, HDGx, HDGy)
+            x3 = COGx - HDGx
+            y3 = COGy - HDGy
             angle = CommonStuff.PolarAngfromRect(x3, y3)
             magnitude = Math.Sqrt((x3 * x3) + (y3 * y3))
         End If
