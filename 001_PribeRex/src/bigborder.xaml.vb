@@ -3,7 +3,7 @@ Imports System.Windows.Input
 Imports System.Windows.Media
 Imports System.Windows.Media.Imaging
 
-Partial Public Class c
+Partial Public Class BigBorder
 
     Public Event BackChanged(bstyle As Byte)
     Public Event MinButtonPressed()

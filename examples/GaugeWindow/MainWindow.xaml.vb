@@ -1,7 +1,7 @@
 Imports PribeRex
 
 ''' <summary>
-''' Hosts a few PribeRex controls in a bigborder frame and feeds them a value. The licence is not
+''' Hosts a few PribeRex controls in a BigBorder frame and feeds them a value. The licence is not
 ''' activated here, so the licensed gauges (WindGauge among them) stay undrawn.
 ''' </summary>
 Class MainWindow
