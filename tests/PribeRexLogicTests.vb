@@ -64,7 +64,7 @@ Public Class WarningsTests
     <Fact>
     Public Sub ActiveBitsGiveTextsInStatusOrder()
         Dim w As New Warnings With {.EngStatus1 = &H8005US, .EngStatus2 = &H80US}
-        Assert.Equal(4, w.aa())
+        Assert.Equal(4, w.Count())
         Assert.Equal("Check Engine", w.Item(1))
         Assert.Equal("Low Oil Pressure", w.Item(2))
         Assert.Equal("Emergency Stop", w.Item(3))
@@ -74,7 +74,7 @@ Public Class WarningsTests
     <Fact>
     Public Sub NoBitsAndIndexPastTheEndGiveEmpty()
         Dim w As New Warnings
-        Assert.Equal(0, w.aa())
+        Assert.Equal(0, w.Count())
         Assert.Equal("", w.Item(1))
         ' SquareWarning's timer may ask for an index the status no longer has.
         w.EngStatus2 = &H1US

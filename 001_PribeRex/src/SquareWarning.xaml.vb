@@ -58,7 +58,7 @@ Partial Public Class SquareWarning
 
             ' The timer only runs while alarms exist. Otherwise the tach caption shows only for a
             ' running engine on the selected side.
-            If MyWarnings.aa > 0 Then
+            If MyWarnings.Count > 0 Then
                 WarnTimer.Enabled = True
             Else
                 WarnTimer.Enabled = False
@@ -84,8 +84,8 @@ Partial Public Class SquareWarning
     End Property
 
     ''' <summary>
-    ''' Elapsed comes from System.Timers, not the dispatcher. Each warning is shown from index aa
-    ''' down to 1, and then it wraps back to aa.
+    ''' Elapsed comes from System.Timers, not the dispatcher. Each warning is shown from index Count
+    ''' down to 1, and then it wraps back to Count.
     ''' </summary>
     Private Sub WarnTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles WarnTimer.Elapsed
 
@@ -95,7 +95,7 @@ Partial Public Class SquareWarning
         Static Iterations As Integer = 0
         Dim currentWarningCount As Integer = 0
 
-        currentWarningCount = MyWarnings.aa()
+        currentWarningCount = MyWarnings.Count()
 
 
         ' When the warning count changes, the cycle restarts from the top of the new list.
@@ -107,7 +107,7 @@ Partial Public Class SquareWarning
         If currentWarningCount > 0 Then
 
             If Iterations = 0 Then
-                WarningIndex = MyWarnings.aa()
+                WarningIndex = MyWarnings.Count()
             End If
             Iterations += 1
 
@@ -135,7 +135,7 @@ Partial Public Class SquareWarning
             WarningIndex -= 1
             If WarningIndex = 0 Then
 
-                WarningIndex = MyWarnings.aa()
+                WarningIndex = MyWarnings.Count()
             End If
 
             Iterations = 1

@@ -31,13 +31,13 @@ Public Class Warnings
     ''' <summary>
     ''' The number of active warnings.
     ''' </summary>
-    Public Function aa() As Integer
+    Public Function Count() As Integer
         Return Active().Count
     End Function
 
     ''' <summary>
-    ''' The text of the i-th active warning, i from 1 to aa(). Any other i gives "", as the
-    ''' status may change between a caller's aa() and this call.
+    ''' The text of the i-th active warning, i from 1 to Count(). Any other i gives "", as the
+    ''' status may change between a caller's Count() and this call.
     ''' </summary>
     Public Function Item(ByVal i As Integer) As String
         Dim list As List(Of String) = Active()
